@@ -4,14 +4,14 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 
 
-<ComClass(ESSVBaseMenu.ClassId, ESSVBaseMenu.InterfaceId, ESSVBaseMenu.EventsId), Guid("7ef852d3-1f8d-44b9-b485-e056069d8254"), ClassInterface(ClassInterfaceType.None), ProgId("SolVES_V1.ESSVBaseMenu")> _
+<ComClass(ESSVBaseMenu.ClassId, ESSVBaseMenu.InterfaceId, ESSVBaseMenu.EventsId), ProgId("SolVES_V1.ESSVBaseMenu")> _
 Public NotInheritable Class ESSVBaseMenu
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseMenu
 
 #Region "COM GUIDs"
     ''' <summary>
-    ''' ClassId must match the Guid attribute on the class. COM registration is keyed on it, so
-    ''' changing either one needs re-registration.
+    ''' ClassId is the class's COM id, the first argument of ComClass. COM registration is keyed on
+    ''' it, so changing it needs re-registration.
     ''' </summary>
     Public Const ClassId As String = "7ef852d3-1f8d-44b9-b485-e056069d8254"
     Public Const InterfaceId As String = "fd20cc07-726c-47b0-8f27-9467eb46d8fa"

@@ -5,7 +5,6 @@ Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Framework
 
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass("918dc755-4e17-4318-8ea7-1822bebaa249", "405f436a-0845-472d-ab73-734727cbdd9e", "ae41a25b-197f-48cd-bba9-8a7ea92eb8c2")> _
 <ProgId("SolVES_V1.ESSVModel")> _
 Public NotInheritable Class ESSVModel

@@ -3,7 +3,6 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' The ComClass GUIDs repeat the constants below and must be kept in step with them.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass("b9ac19b2-eca7-4b62-ae36-565e56ee2dd2", "5ab0a854-4996-4acd-9378-673f55ace37c", "0f93dc09-51d0-4304-96de-796b5a61dc4b")> _
 <ProgId("SolVES_V1.ModelsMenu")> _
 Public NotInheritable Class ModelsMenu

@@ -3,7 +3,6 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' The ComClass GUIDs repeat the constants below and must be kept in step with them.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None)> _
 <ProgId("SolVES_V1.ProjSetup")> _
 <ComClass("6c638857-68b6-4d12-98bb-69773f5a294e", "e3a151d3-2e74-4a72-a783-1c928e21fb7f", "4b7a7bfc-990b-416c-8b8d-d974b618fe28")> _
 Public NotInheritable Class ProjSetup
