@@ -20,6 +20,8 @@ Public Class ArcMapWindow
         Controls.Add(Listing)
         Controls.Add(MenuBar)
         MainMenuStrip = MenuBar
+        RemoveHandler Application.ThreadException, AddressOf ReportError
+        AddHandler Application.ThreadException, AddressOf ReportError
         Reflection.Assembly.Load(addIn)
         AddItems(MenuBar.Items, CType(CreateObject(toolbarProgId), BaseMenu))
         AddHandler App.MxDocument.Changed, AddressOf ShowDocument
@@ -51,7 +53,7 @@ Public Class ArcMapWindow
     End Sub
 
     ''' <summary>An error that escapes a command is reported, and the host keeps running.</summary>
-    Public Shared Sub ReportError(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+    Private Shared Sub ReportError(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
         MessageBox.Show(e.Exception.ToString(), "ArcMap")
     End Sub
 
@@ -61,7 +63,6 @@ Module Program
 
     <STAThread>
     Sub Main()
-        AddHandler Application.ThreadException, AddressOf ArcMapWindow.ReportError
         Application.Run(New ArcMapWindow("SolVES_V1", "SolVES_V1.SolVESToolbar"))
     End Sub
 

@@ -1,0 +1,122 @@
+' Test helpers: the stand-in host started as a user starts it, its menus and the forms' controls
+' clicked as a user clicks them, and the dialogs that the add-in opens answered.
+Imports System.Reflection
+Imports ArcMap
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Friend Module Driver
+
+    Public Function StartHost() As ArcMapWindow
+        Return New ArcMapWindow("SolVES_V1", "SolVES_V1.SolVESToolbar")
+    End Function
+
+    ''' <summary>A fresh copy of the sample home folder.</summary>
+    Public Function NewHome() As String
+        Dim home As String = Path.Combine(Path.GetTempPath(), "solves-" & Guid.NewGuid().ToString("N"))
+        For Each file As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleHome"), "*", SearchOption.AllDirectories)
+            Dim target As String = home & file.Substring(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleHome").Length)
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            IO.File.Copy(file, target)
+        Next
+        Return home
+    End Function
+
+    Public Function MenuItem(ByVal host As ArcMapWindow, ByVal ParamArray captions() As String) As ToolStripMenuItem
+        Dim items As ToolStripItemCollection = host.MenuBar.Items, item As ToolStripMenuItem = Nothing
+        For Each caption As String In captions
+            item = items.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text = caption)
+            items = item.DropDownItems
+        Next
+        Return item
+    End Function
+
+    Public Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Public Function IsShown(ByVal parent As Control, ByVal name As String) As Boolean
+        Return parent.Controls.Find(name, True).Any(Function(c) c.Visible)
+    End Function
+
+    ''' <summary>A click as the user makes it: Click and MouseClick.</summary>
+    Public Sub Press(ByVal parent As Control, ByVal name As String)
+        Dim control As Control = Find(Of Control)(parent, name)
+        Raise(control, "OnClick", EventArgs.Empty)
+        Raise(control, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+    End Sub
+
+    Private Sub Raise(ByVal control As Control, ByVal handler As String, ByVal e As EventArgs)
+        Try
+            GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {e})
+        Catch ex As TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Sub
+
+    Public Function OpenForm(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>Picks a folder in the folder dialog and presses its OK.</summary>
+    Public Sub ChooseFolder(ByVal dialog As Form, ByVal folder As String)
+        Dim tree As Control = AllControls(dialog).Single(Function(c) c.GetType().Name = "FolderBrowserTreeView")
+        tree.GetType().GetMethod("SetSelectedPath", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {folder})
+        AllControls(dialog).OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+    End Sub
+
+    Private Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    ''' <summary>New SolVES Project on the home folder: the folder button, then OK.</summary>
+    Public Function SetUpProject(ByVal host As ArcMapWindow, ByVal home As String) As Dialogs
+        Dim answers As New Dialogs(
+            Sub(dialog)
+                Find(Of TextBox)(dialog, "tb_forest_Nm").Text = "Sample Forest"
+                Find(Of TextBox)(dialog, "tb_SA_Name").Text = "Study Area"
+                Find(Of TextBox)(dialog, "tb_hillshade_name").Text = "Hillshade"
+                Find(Of TextBox)(dialog, "tb_LocBnd_Name").Text = "States"
+                Press(dialog, "PictureBox1")
+                Press(dialog, "OK_Button")
+            End Sub,
+            Sub(folderDialog) ChooseFolder(folderDialog, home))
+        MenuItem(host, "SolVES", "Project Setup", "New SolVES Project").PerformClick()
+        answers.Dispose()
+        Return answers
+    End Function
+
+End Module
+
+''' <summary>Answers the dialogs that open while it lives: each message box is read and closed,
+''' each other new form goes to the next answer.</summary>
+Friend Class Dialogs
+    Implements IDisposable
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly answers As Queue(Of Action(Of Form))
+    Private ReadOnly seen As HashSet(Of Form)
+    Private WithEvents Ticker As New Timer With {.Interval = 50}
+
+    Public Sub New(ByVal ParamArray answers() As Action(Of Form))
+        Me.answers = New Queue(Of Action(Of Form))(answers)
+        seen = New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Ticker.Start()
+    End Sub
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not form.Visible OrElse Not seen.Add(form) Then Continue For
+            If form.GetType().Name = "MessageBoxForm" Then
+                Messages.Add(CStr(form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)))
+                form.Close()
+            ElseIf answers.Count > 0 Then
+                answers.Dequeue()(form)
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Ticker.Stop()
+    End Sub
+
+End Class
