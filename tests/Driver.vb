@@ -61,7 +61,7 @@ Friend Module Driver
     ''' <summary>Picks a folder in the folder dialog and presses its OK.</summary>
     Public Sub ChooseFolder(ByVal dialog As Form, ByVal folder As String)
         Dim tree As Control = AllControls(dialog).Single(Function(c) c.GetType().Name = "FolderBrowserTreeView")
-        tree.GetType().GetMethod("SetSelectedPath", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {folder})
+        CType(tree.GetType().GetField("parentDialog", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tree), FolderBrowserDialog).SelectedPath = folder
         AllControls(dialog).OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
     End Sub
 
@@ -88,8 +88,9 @@ Friend Module Driver
 
 End Module
 
-''' <summary>Answers the dialogs that open while it lives: each message box is read and closed,
-''' each other new form goes to the next answer.</summary>
+''' <summary>Answers the dialogs that are shown while it lives: each message box is read and closed,
+''' each other form goes to the next answer, run after the timer's tick so that a dialog that
+''' the answer opens is answered too.</summary>
 Friend Class Dialogs
     Implements IDisposable
     Public ReadOnly Messages As New List(Of String)
@@ -99,20 +100,31 @@ Friend Class Dialogs
 
     Public Sub New(ByVal ParamArray answers() As Action(Of Form))
         Me.answers = New Queue(Of Action(Of Form))(answers)
-        seen = New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        seen = New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible))
         Ticker.Start()
     End Sub
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
+        seen.RemoveWhere(Function(f) Not f.Visible)
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not form.Visible OrElse Not seen.Add(form) Then Continue For
             If form.GetType().Name = "MessageBoxForm" Then
                 Messages.Add(CStr(form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)))
                 form.Close()
             ElseIf answers.Count > 0 Then
-                answers.Dequeue()(form)
+                Dim answer As Action(Of Form) = answers.Dequeue()
+                form.BeginInvoke(New MethodInvoker(Sub() Reply(answer, form)))
             End If
         Next
+    End Sub
+
+    ''' <summary>An error that escapes the answer goes where an event handler's error goes.</summary>
+    Private Shared Sub Reply(ByVal answer As Action(Of Form), ByVal form As Form)
+        Try
+            answer(form)
+        Catch ex As Exception
+            Application.OnThreadException(ex)
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -165,6 +165,7 @@ Namespace ESRI.ArcGIS.ArcMapUI
             Dim text As New StringBuilder
             For Each m As Map In MapList
                 text.AppendLine("Map: " & m.Name & If(m Is Layout.FocusMap, " (focus)", ""))
+                If m.Extent IsNot Nothing Then text.AppendLine("  Extent: " & PageElement.Place(m.Extent))
                 For i As Integer = 0 To m.LayerCount - 1
                     text.AppendLine("  Layer: " & m.Layer(i).Name & CType(m.Layer(i), IDescribed).Describe())
                 Next
