@@ -43,9 +43,9 @@ Public Class support
                     pPropertySet.SetProperty("DATABASE", Fname)
                     Dim pWorksp As IWorkspace
                     pWorksp = pWSF.Open(pPropertySet, 0)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorksp)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(pWSF)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(pPropertySet)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pWorksp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorksp)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pWSF) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWSF)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pPropertySet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pPropertySet)
                     pPropertySet = Nothing
                     pWorksp = Nothing
                     pWSF = Nothing
@@ -71,10 +71,10 @@ Public Class support
                         ' Open a Workspace.
                         Dim pWorkspace As IWorkspace
                         pWorkspace = CType(pName.Open(), IWorkspace)
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspace)
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspaceFactory)
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspaceName)
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(pName)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(pWorkspace) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspace)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(pWorkspaceFactory) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspaceFactory)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(pWorkspaceName) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspaceName)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(pName) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pName)
                         pWorkspaceName = Nothing
                         pWorkspace = Nothing
                         pWorkspaceFactory = Nothing
@@ -102,10 +102,10 @@ Public Class support
                 ' Opening the new workspace once confirms it is usable. The reference is released
                 ' right away, and later calls open it again by path.
                 pWorkspace = CType(pName.Open(), IWorkspace)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspace)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(pFGDBWSF)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(pFGDBWorkspaceName)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(pName)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pWorkspace) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWorkspace)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFGDBWSF) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFGDBWSF)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFGDBWorkspaceName) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFGDBWorkspaceName)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pName) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pName)
 
                 pFGDBWorkspaceName = Nothing
                 pWorkspace = Nothing
@@ -180,7 +180,7 @@ Public Class support
         Catch ex As Exception
 
         Finally
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pTable)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pTable) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pTable)
             pTable = Nothing
             pQueryFilt = Nothing
             pRowToModify = Nothing
@@ -319,9 +319,9 @@ Public Class support
             returnString = "Error in deletegeodb " & ex.Message
         Finally
             ' Full release so no reference from this call keeps scratch.gdb open.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWorkspace)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWSF)
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pPropertySet)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pWorkspace) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWorkspace)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pWSF) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pWSF)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pPropertySet) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pPropertySet)
             gp = Nothing
 
         End Try
@@ -1369,7 +1369,7 @@ Public Class support
             theMessage = "Error in insData " & ex.Message
             Return theMessage
         Finally
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pws)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pws) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pws)
             pws = Nothing
         End Try
     End Function

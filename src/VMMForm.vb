@@ -140,8 +140,8 @@ Public Class VMMForm
             strPath = HomeDir & "\Scratch\scratch.gdb"
             fileWS = New FileGDBWorkspaceFactory
             Dim rasterWorkspaceEx As IRasterWorkspaceEx = fileWS.OpenFromFile(strPath, 0)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(fileWS)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(rasterWorkspaceEx)
+            If System.Runtime.InteropServices.Marshal.IsComObject(fileWS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(fileWS)
+            If System.Runtime.InteropServices.Marshal.IsComObject(rasterWorkspaceEx) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(rasterWorkspaceEx)
 
             featWS = Nothing
             fileWS = Nothing

@@ -7,7 +7,11 @@ Imports ArcMap
 
 Friend Module Driver
 
+    ''' <summary>A host as a new ArcMap process starts it: the add-in's shared state is empty.</summary>
     Public Function StartHost() As ArcMapWindow
+        For Each field As FieldInfo In GetType(SolVES_V1.support).Assembly.GetType("SolVES_V1.GlobalMod").GetFields(BindingFlags.Static Or BindingFlags.NonPublic)
+            field.SetValue(Nothing, Nothing)
+        Next
         Return New ArcMapWindow("SolVES_V1", "SolVES_V1.SolVESToolbar")
     End Function
 
@@ -39,18 +43,15 @@ Friend Module Driver
         Return parent.Controls.Find(name, True).Any(Function(c) c.Visible)
     End Function
 
-    ''' <summary>A click as the user makes it: Click and MouseClick.</summary>
+    ''' <summary>A click as the user makes it: Click and MouseClick; an error that escapes the
+    ''' handlers goes where the message loop sends it.</summary>
     Public Sub Press(ByVal parent As Control, ByVal name As String)
         Dim control As Control = Find(Of Control)(parent, name)
-        Raise(control, "OnClick", EventArgs.Empty)
-        Raise(control, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
-    End Sub
-
-    Private Sub Raise(ByVal control As Control, ByVal handler As String, ByVal e As EventArgs)
         Try
-            GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {e})
+            GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
+            GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
         Catch ex As TargetInvocationException
-            Throw ex.InnerException
+            Application.OnThreadException(ex.InnerException)
         End Try
     End Sub
 
@@ -132,3 +133,33 @@ Friend Class Dialogs
     End Sub
 
 End Class
+
+''' <summary>What the add-in wrote to a home folder: table rows by field name and raster cells.</summary>
+Friend Module Outputs
+
+    Public Function Rows(ByVal file As String) As List(Of Dictionary(Of String, String))
+        Dim lines As String() = IO.File.ReadAllLines(file)
+        Dim header As String() = lines(0).Split(ControlChars.Tab)
+        Return lines.Skip(1).Select(Function(l) header.Zip(l.Split(ControlChars.Tab), Function(h, v) New With {h, v}).ToDictionary(Function(p) p.h, Function(p) p.v, StringComparer.OrdinalIgnoreCase)).ToList()
+    End Function
+
+    Public Function Number(ByVal text As String) As Double
+        Return Double.Parse(text, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>The cells of an ASCII grid, top row first, NaN for NoData; x and y of the cell centres.</summary>
+    Public Function Cells(ByVal file As String) As List(Of Double())
+        Dim tokens As String() = IO.File.ReadAllText(file).Split({" "c, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim cols As Integer = CInt(tokens(1)), rowCount As Integer = CInt(tokens(3))
+        Dim x0 As Double = Number(tokens(5)), y0 As Double = Number(tokens(7)), size As Double = Number(tokens(9))
+        Return Enumerable.Range(0, cols * rowCount).Select(Function(i) New Double() {
+            If(tokens(12 + i) = "-9999", Double.NaN, Number(tokens(12 + i))), x0 + (i Mod cols + 0.5) * size, y0 + (rowCount - i \ cols - 0.5) * size}).ToList()
+    End Function
+
+    ''' <summary>The value of the grid's cell under a point.</summary>
+    Public Function ValueAt(ByVal grid As List(Of Double()), ByVal x As Double, ByVal y As Double) As Double
+        Dim size As Double = Math.Abs(grid(0)(1) - grid(1)(1))
+        Return grid.Single(Function(c) Math.Abs(c(1) - x) < size / 2 AndAlso Math.Abs(c(2) - y) < size / 2)(0)
+    End Function
+
+End Module

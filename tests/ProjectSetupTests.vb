@@ -43,11 +43,8 @@ Public Class ProjectSetupTests
     Public Sub OkWithoutAHomeFolderReportsTheErrorAndTheHostKeepsRunning()
         Dim host As ArcMapWindow = StartHost()
         Using answers As New Dialogs(Sub(dialog)
-                                         Try
-                                             Press(dialog, "OK_Button")
-                                         Finally
-                                             Press(dialog, "Cancel_Button")
-                                         End Try
+                                         Press(dialog, "OK_Button")
+                                         Press(dialog, "Cancel_Button")
                                      End Sub)
             MenuItem(host, "SolVES", "Project Setup", "New SolVES Project").PerformClick()
             Assert.Contains(answers.Messages, Function(m) m.Contains("Failed to open the workspace"))

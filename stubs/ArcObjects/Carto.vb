@@ -86,15 +86,8 @@ Namespace ESRI.ArcGIS.Carto
         Public Property Raster As IRaster Implements IRasterRenderer.Raster
         Public Property Field As String = "Value" Implements IRasterUniqueValueRenderer.Field
 
-        ''' <summary>Without classes yet, makes one class per value of the raster's attribute table.</summary>
+        ''' <summary>Nothing is drawn, so there is nothing to redraw.</summary>
         Public Sub Update() Implements IRasterRenderer.Update
-            Dim table As TableData = If(Raster Is Nothing, Nothing, CType(Raster, FileRaster).Table())
-            If values.Count > 0 OrElse table Is Nothing Then Return
-            For Each row As Object() In table.Rows
-                ClassCount(0) = values.Count + 1
-                AddValue(0, values.Count - 1, row(table.FieldIndex(Field)))
-                Label(0, values.Count - 1) = CStr(row(table.FieldIndex(Field)))
-            Next
         End Sub
 
         Public WriteOnly Property ClassCount(ByVal iHeading As Integer) As Integer Implements IRasterUniqueValueRenderer.ClassCount
@@ -131,7 +124,7 @@ Namespace ESRI.ArcGIS.Carto
             Return String.Join("; ", Enumerable.Range(0, values.Count).Where(Function(i) values(i).Count > 0).Select(
                 Function(i) labels(i) & " = " & String.Join(",", values(i)) &
                     If(TypeOf symbols(i) Is ISimpleFillSymbol AndAlso CType(symbols(i), ISimpleFillSymbol).Color IsNot Nothing,
-                       " #" & CType(symbols(i), ISimpleFillSymbol).Color.RGB.ToString("X6"), "")))
+                       " " & RgbColor.Describe(CType(symbols(i), ISimpleFillSymbol).Color), "")))
         End Function
     End Class
 
@@ -434,7 +427,17 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>An element of the page layout.</summary>
     Public MustInherit Class PageElement
         Implements IElement
+        Private placed As IGeometry
+
+        ''' <summary>The element keeps a copy of the geometry it is given.</summary>
         Public Property Geometry As IGeometry Implements IElement.Geometry
+            Get
+                Return placed
+            End Get
+            Set(ByVal value As IGeometry)
+                placed = Shape.Copy(value)
+            End Set
+        End Property
 
         Public Sub Activate(ByVal Display As IScreenDisplay) Implements IElement.Activate
         End Sub

@@ -10,6 +10,11 @@ Namespace ESRI.ArcGIS.Display
         Implements IColor
         Public Property RGB As Integer Implements IColor.RGB
         Public Property Transparency As Byte = 255 Implements IColor.Transparency
+
+        ''' <summary>"#RRGGBB"; RGB holds red in its lowest byte.</summary>
+        Friend Shared Function Describe(ByVal color As IColor) As String
+            Return String.Format("#{0:X2}{1:X2}{2:X2}", color.RGB And 255, (color.RGB >> 8) And 255, (color.RGB >> 16) And 255)
+        End Function
     End Class
 
     Public Class RgbColorClass

@@ -73,6 +73,17 @@ Namespace ESRI.ArcGIS.Geometry
             Me.Geometry = geometry
         End Sub
 
+        ''' <summary>A copy of a point or envelope; a feature's shape is not changed, so it is shared.</summary>
+        Public Shared Function Copy(ByVal g As IGeometry) As IGeometry
+            If TypeOf g Is IPoint Then Return New Point With {.X = CType(g, IPoint).X, .Y = CType(g, IPoint).Y}
+            If TypeOf g Is IEnvelope Then
+                Dim env As New Envelope, source As IEnvelope = CType(g, IEnvelope)
+                env.PutCoords(source.XMin, source.YMin, source.XMax, source.YMax)
+                Return env
+            End If
+            Return g
+        End Function
+
         ''' <summary>Any stand-in geometry as a NetTopologySuite geometry.</summary>
         Public Shared Function ToNts(ByVal g As IGeometry) As NetTopologySuite.Geometries.Geometry
             Dim factory As New GeometryFactory()
