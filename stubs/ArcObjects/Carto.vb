@@ -165,16 +165,29 @@ Namespace ESRI.ArcGIS.Carto
         Function [Next]() As ILayer
     End Interface
 
-    Friend Class LayerList
-        Implements IEnumLayer
-        Private ReadOnly items As Queue(Of ILayer)
+    ''' <summary>Enumerates datasets, layers or elements: each once, then Nothing.</summary>
+    Friend Class ItemEnumerator
+        Implements IEnumDataset, IEnumLayer, IEnumElement
+        Private ReadOnly items As Queue(Of Object)
 
-        Public Sub New(ByVal layers As IEnumerable(Of ILayer))
-            items = New Queue(Of ILayer)(layers)
+        Public Sub New(ByVal items As IEnumerable)
+            Me.items = New Queue(Of Object)(items.Cast(Of Object)())
         End Sub
 
-        Public Function [Next]() As ILayer Implements IEnumLayer.Next
+        Private Function NextItem() As Object
             Return If(items.Count = 0, Nothing, items.Dequeue())
+        End Function
+
+        Private Function NextDataset() As IDataset Implements IEnumDataset.Next
+            Return CType(NextItem(), IDataset)
+        End Function
+
+        Private Function NextLayer() As ILayer Implements IEnumLayer.Next
+            Return CType(NextItem(), ILayer)
+        End Function
+
+        Private Function NextElement() As IElement Implements IEnumElement.Next
+            Return CType(NextItem(), IElement)
         End Function
     End Class
 
@@ -279,7 +292,7 @@ Namespace ESRI.ArcGIS.Carto
         ''' <summary>The layers that implement the interface whose id the UID holds.</summary>
         Public ReadOnly Property Layers(ByVal uid As UID, ByVal recursive As Boolean) As IEnumLayer Implements IMap.Layers
             Get
-                Return New LayerList(layerList.Where(Function(l) uid Is Nothing OrElse
+                Return New ItemEnumerator(layerList.Where(Function(l) uid Is Nothing OrElse
                     l.GetType().GetInterfaces().Any(Function(i) i.GUID = New Guid(CStr(uid.Value)))).ToList())
             End Get
         End Property
@@ -366,10 +379,9 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>The page layout: page size and the elements on the page, in the order added.</summary>
     Friend Class PageLayout
-        Implements IPageLayout, IPage, IActiveView, IGraphicsContainer, IEnumElement
+        Implements IPageLayout, IPage, IActiveView, IGraphicsContainer
         Private ReadOnly document As MxDocument
         Friend ReadOnly Elements As New List(Of PageElement)
-        Private found As Queue(Of IElement)
         Friend PageSize As String = ""
         Public Property FocusMap As IMap Implements IActiveView.FocusMap
         Public Property Extent As IEnvelope Implements IActiveView.Extent
@@ -405,12 +417,8 @@ Namespace ESRI.ArcGIS.Carto
         ''' <summary>The elements lying inside the envelope, or Nothing when there are none.</summary>
         Public Function LocateElementsByEnvelope(ByVal Envelope As IEnvelope) As IEnumElement Implements IGraphicsContainer.LocateElementsByEnvelope
             Dim area As NetTopologySuite.Geometries.Geometry = Shape.ToNts(Envelope)
-            found = New Queue(Of IElement)(Elements.Where(Function(e) e.Geometry IsNot Nothing AndAlso area.Covers(Shape.ToNts(e.Geometry))))
-            Return If(found.Count = 0, Nothing, Me)
-        End Function
-
-        Public Function [Next]() As IElement Implements IEnumElement.Next
-            Return If(found.Count = 0, Nothing, found.Dequeue())
+            Dim found As List(Of PageElement) = Elements.Where(Function(e) e.Geometry IsNot Nothing AndAlso area.Covers(Shape.ToNts(e.Geometry))).ToList()
+            Return If(found.Count = 0, Nothing, New ItemEnumerator(found))
         End Function
 
         Public Sub Refresh() Implements IActiveView.Refresh
@@ -547,9 +555,6 @@ Namespace ESRI.ArcGIS.Carto
 
     Public Enum esriRectanglePosition
         esriTopSide = 1
-        esriBottomSide = 2
-        esriLeftSide = 3
-        esriRightSide = 4
     End Enum
 
     Public Class LegendFormat

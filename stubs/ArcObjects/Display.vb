@@ -25,10 +25,7 @@ Namespace ESRI.ArcGIS.Display
     End Interface
 
     Public Enum esriTextHorizontalAlignment
-        esriTHALeft = 0
         esriTHACenter = 1
-        esriTHARight = 2
-        esriTHAFull = 3
     End Enum
 
     Public Interface ITextSymbol
@@ -69,7 +66,6 @@ Namespace ESRI.ArcGIS.Display
     End Class
 
     Public Enum esriSimpleFillStyle
-        esriSFSSolid = 0
         esriSFSHollow = 1
     End Enum
 

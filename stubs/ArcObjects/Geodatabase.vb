@@ -91,7 +91,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Enum esriSpatialRelEnum
-        esriSpatialRelUndefined = 0
         esriSpatialRelIntersects = 1
     End Enum
 
@@ -219,26 +218,13 @@ Namespace ESRI.ArcGIS.Geodatabase
                         datasets.Add(New FileRaster(file))
                     End If
                 Next
-                Return New DatasetList(datasets)
+                Return New Carto.ItemEnumerator(datasets)
             End Get
         End Property
 
         Public Sub Delete() Implements IDataset.Delete
             Directory.Delete(Folder, True)
         End Sub
-    End Class
-
-    Friend Class DatasetList
-        Implements IEnumDataset
-        Private ReadOnly items As Queue(Of IDataset)
-
-        Public Sub New(ByVal datasets As IEnumerable(Of IDataset))
-            items = New Queue(Of IDataset)(datasets)
-        End Sub
-
-        Public Function [Next]() As IDataset Implements IEnumDataset.Next
-            Return If(items.Count = 0, Nothing, items.Dequeue())
-        End Function
     End Class
 
     ''' <summary>A table or feature class; joined layers and views hold one without a file.</summary>
@@ -311,7 +297,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public ReadOnly Property Subsets As IEnumDataset Implements IDataset.Subsets
             Get
-                Return New DatasetList({})
+                Return New Carto.ItemEnumerator({})
             End Get
         End Property
 
@@ -405,7 +391,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ''' <summary>A raster dataset with its single band and attribute table.</summary>
     Friend Class FileRaster
-        Implements IRasterDataset, IRaster, IDataset, IGeoDataset, IRasterBandCollection, IRasterBand
+        Implements IRasterDataset, IRaster, IDataset, IRasterBandCollection, IRasterBand
         Public ReadOnly Path As String
         Private cells As Grid
 
@@ -434,21 +420,13 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public ReadOnly Property Subsets As IEnumDataset Implements IDataset.Subsets
             Get
-                Return New DatasetList({})
+                Return New Carto.ItemEnumerator({})
             End Get
         End Property
 
         Public Sub Delete() Implements IDataset.Delete
             GdbPath.DeleteDataset(IO.Path.GetDirectoryName(Path), Name)
         End Sub
-
-        Public ReadOnly Property Extent As IEnvelope Implements IGeoDataset.Extent
-            Get
-                Dim env As New Envelope
-                env.PutCoords(Grid.XMin, Grid.YMin, Grid.XMin + Grid.Cols * Grid.Cell, Grid.YMin + Grid.Rows * Grid.Cell)
-                Return env
-            End Get
-        End Property
 
         Public ReadOnly Property Item(ByVal Index As Integer) As IRasterBand Implements IRasterBandCollection.Item
             Get
