@@ -474,7 +474,7 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
         Implements Geodatabase.IWorkspaceFactory
 
         Public Function Open(ByVal ConnectionProperties As IPropertySet, ByVal hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.Open
-            Return OpenFromFile(CStr(ConnectionProperties.GetProperty("DATABASE")), hWnd)
+            Return OpenFromFile(CStr(CType(ConnectionProperties, PropertySet).Values("DATABASE")), hWnd)
         End Function
 
         Public Function OpenFromFile(ByVal fileName As String, ByVal hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.OpenFromFile

@@ -20,20 +20,15 @@ Namespace ESRI.ArcGIS.esriSystem
 
     Public Interface IPropertySet
         Sub SetProperty(ByVal Name As String, ByVal Value As Object)
-        Function GetProperty(ByVal Name As String) As Object
     End Interface
 
     Public Class PropertySet
         Implements IPropertySet
-        Private ReadOnly values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+        Friend ReadOnly Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         Public Sub SetProperty(ByVal Name As String, ByVal Value As Object) Implements IPropertySet.SetProperty
-            values(Name) = Value
+            Values(Name) = Value
         End Sub
-
-        Public Function GetProperty(ByVal Name As String) As Object Implements IPropertySet.GetProperty
-            Return If(values.ContainsKey(Name), values(Name), Nothing)
-        End Function
     End Class
 
     ''' <summary>A class or interface id, as a "{guid}" or a ProgId.</summary>
