@@ -203,6 +203,7 @@ Public Class ESSVForm
         Catch ex As Exception
             ' Any failing step ends the run here, and the message is shown to the user.
             MsgBox("ERROR: " & ex.Message)
+            m_application.Visible = True
         Finally
             ' Releases the geoprocessor whether or not the run failed.
             gp = Nothing
