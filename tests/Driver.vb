@@ -15,9 +15,12 @@ Friend Module Driver
         Return New ArcMapWindow("SolVES_V1", "SolVES_V1.SolVESToolbar")
     End Function
 
-    ''' <summary>A fresh copy of the sample home folder.</summary>
+    Public ReadOnly Homes As New List(Of String)
+
+    ''' <summary>A fresh copy of the sample home folder, removed after the test.</summary>
     Public Function NewHome() As String
         Dim home As String = Path.Combine(Path.GetTempPath(), "solves-" & Guid.NewGuid().ToString("N"))
+        Homes.Add(home)
         For Each file As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleHome"), "*", SearchOption.AllDirectories)
             Dim target As String = home & file.Substring(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleHome").Length)
             Directory.CreateDirectory(Path.GetDirectoryName(target))

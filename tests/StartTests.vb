@@ -1,7 +1,8 @@
 Imports ArcMap
 Imports SolVES_V1
 
-''' <summary>Each test starts its own host; the forms it leaves open are closed after it.</summary>
+''' <summary>Each test starts its own host; the forms it leaves open and its home folders are
+''' removed after it.</summary>
 Public MustInherit Class UiTest
     Implements IDisposable
 
@@ -9,6 +10,8 @@ Public MustInherit Class UiTest
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
             form.Close()
         Next
+        Homes.ForEach(Sub(home) Directory.Delete(home, True))
+        Homes.Clear()
     End Sub
 
 End Class
