@@ -292,8 +292,7 @@ Namespace ESRI.ArcGIS.Carto
         ''' <summary>The layers that implement the interface whose id the UID holds.</summary>
         Public ReadOnly Property Layers(ByVal uid As UID, ByVal recursive As Boolean) As IEnumLayer Implements IMap.Layers
             Get
-                Return New ItemEnumerator(layerList.Where(Function(l) uid Is Nothing OrElse
-                    l.GetType().GetInterfaces().Any(Function(i) i.GUID = New Guid(CStr(uid.Value)))).ToList())
+                Return New ItemEnumerator(layerList.Where(Function(l) l.GetType().GetInterfaces().Any(Function(i) i.GUID = New Guid(CStr(uid.Value)))).ToList())
             End Get
         End Property
 

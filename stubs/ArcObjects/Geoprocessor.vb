@@ -74,7 +74,6 @@ Namespace ESRI.ArcGIS.Geoprocessor
             Dim item As Object = InMap(input)
             If TypeOf item Is FeatureLayer Then Return CType(CType(item, FeatureLayer).FeatureClass, FileTable).Data
             If TypeOf item Is StandaloneTable Then Return CType(CType(item, StandaloneTable).Table, FileTable).Data
-            If TypeOf item Is RasterLayer Then Return CType(CType(item, RasterLayer).Raster, FileRaster).Table()
             Dim name As String = Nothing
             Dim folder As String = GdbPath.Split(CStr(input), name)
             Dim file As String = GdbPath.FindFile(folder, name, ".txt")
@@ -90,11 +89,9 @@ Namespace ESRI.ArcGIS.Geoprocessor
             Return data
         End Function
 
-        ''' <summary>A raster dataset object, raster layer or raster path.</summary>
+        ''' <summary>A raster dataset object or raster path.</summary>
         Friend Function ReadRaster(ByVal input As Object) As Grid
             If TypeOf input Is FileRaster Then Return CType(input, FileRaster).Grid
-            Dim item As Object = InMap(input)
-            If TypeOf item Is RasterLayer Then Return CType(CType(item, RasterLayer).Raster, FileRaster).Grid
             Dim name As String = Nothing
             Dim file As String = GdbPath.FindFile(GdbPath.Split(CStr(input), name), name, ".asc")
             If file Is Nothing Then Throw New ArgumentException("Raster " & CStr(input) & " does not exist")
@@ -102,7 +99,7 @@ Namespace ESRI.ArcGIS.Geoprocessor
         End Function
 
         Friend Function IsRaster(ByVal input As Object) As Boolean
-            If TypeOf input Is FileRaster OrElse TypeOf InMap(input) Is RasterLayer Then Return True
+            If TypeOf input Is FileRaster Then Return True
             Dim name As String = Nothing
             Return TypeOf input Is String AndAlso GdbPath.FindFile(GdbPath.Split(CStr(input), name), name, ".asc") IsNot Nothing
         End Function

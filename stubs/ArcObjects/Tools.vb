@@ -233,21 +233,15 @@ Namespace ESRI.ArcGIS.DataManagementTools
         End Sub
     End Class
 
-    ''' <summary>Deletes a geodatabase folder or a dataset.</summary>
+    ''' <summary>Deletes a geodatabase folder.</summary>
     Public Class Delete
         Inherits AbstractGPProcess
         Public Property in_data As Object
 
         Friend Overrides Sub Run(ByVal gp As Geoprocessor.Geoprocessor)
             Dim folder As String = GdbPath.Resolve(CStr(in_data))
-            If Directory.Exists(folder) Then
-                Directory.Delete(folder, True)
-                Return
-            End If
-            Dim name As String = Nothing
-            folder = GdbPath.Split(CStr(in_data), name)
-            If GdbPath.FindFile(folder, name, ".txt") Is Nothing AndAlso GdbPath.FindFile(folder, name, ".asc") Is Nothing Then Throw New ArgumentException(CStr(in_data) & " does not exist")
-            GdbPath.DeleteDataset(folder, name)
+            If Not Directory.Exists(folder) Then Throw New ArgumentException(CStr(in_data) & " does not exist")
+            Directory.Delete(folder, True)
         End Sub
     End Class
 
@@ -278,7 +272,7 @@ End Namespace
 Namespace ESRI.ArcGIS.SpatialAnalystTools
 
     ''' <summary>Kernel density of points (quartic kernel), weighted by the population field, per
-    ''' square map unit, on the Extent environment or the points' extent.</summary>
+    ''' square map unit, on the cells of the Extent environment.</summary>
     Public Class KernelDensity
         Inherits AbstractGPProcess
         Public Property in_features As Object
@@ -290,14 +284,9 @@ Namespace ESRI.ArcGIS.SpatialAnalystTools
 
         Friend Overrides Sub Run(ByVal gp As Geoprocessor.Geoprocessor)
             Dim data As TableData = gp.ReadFeatures(in_features)
-            Dim weight As Integer = If(population_field Is Nothing OrElse CStr(population_field).Equals("NONE", StringComparison.OrdinalIgnoreCase), -1, AnalysisTools.Statistics.FieldOf(data, CStr(population_field)))
-            Dim points = data.Rows.Select(Function(r) New With {.At = data.Shape(r).Coordinate, .Weight = If(weight < 0, 1.0, If(IsDBNull(r(weight)), 0.0, CDbl(r(weight))))}).ToList()
-            Dim box() As Double
-            If gp.Env("Extent") IsNot Nothing Then
-                box = gp.Env("Extent").Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) Double.Parse(v, CultureInfo.InvariantCulture)).ToArray()
-            Else
-                box = {points.Min(Function(p) p.At.X), points.Min(Function(p) p.At.Y), points.Max(Function(p) p.At.X), points.Max(Function(p) p.At.Y)}
-            End If
+            Dim weight As Integer = AnalysisTools.Statistics.FieldOf(data, CStr(population_field))
+            Dim points = data.Rows.Select(Function(r) New With {.At = data.Shape(r).Coordinate, .Weight = If(IsDBNull(r(weight)), 0.0, CDbl(r(weight)))}).ToList()
+            Dim box() As Double = gp.Env("Extent").Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) Double.Parse(v, CultureInfo.InvariantCulture)).ToArray()
             Dim cell As Double = CDbl(cell_size), radius As Double = CDbl(search_radius)
             Dim result As New Grid(Math.Max(1, CInt(Math.Ceiling((box(2) - box(0)) / cell - 0.000001))), Math.Max(1, CInt(Math.Ceiling((box(3) - box(1)) / cell - 0.000001))), box(0), box(1), cell, False)
             For r As Integer = 0 To result.Rows - 1
@@ -492,7 +481,7 @@ Namespace ESRI.ArcGIS.SpatialAnalystTools
     End Class
 
     ''' <summary>Ranges "from to new" or values "old new", separated by ";"; other values become
-    ''' NoData (or keep their value with missing_values DATA).</summary>
+    ''' NoData.</summary>
     Public Class Reclassify
         Inherits AbstractGPProcess
         Public Property in_raster As Object
@@ -505,13 +494,12 @@ Namespace ESRI.ArcGIS.SpatialAnalystTools
             Dim rules As New List(Of Double())
             For Each entry As String In CStr(remap).Split(";"c).Select(Function(s) s.Trim()).Where(Function(s) s <> "")
                 Dim parts() As Double = entry.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(
-                    Function(p) If(p.Equals("NODATA", StringComparison.OrdinalIgnoreCase), Double.NaN, Double.Parse(p, NumberStyles.Float, CultureInfo.InvariantCulture))).ToArray()
+                    Function(p) Double.Parse(p, NumberStyles.Float, CultureInfo.InvariantCulture)).ToArray()
                 rules.Add(If(parts.Length = 2, {parts(0), parts(0), parts(1)}, parts))
             Next
-            Dim keep As Boolean = CStr(missing_values).Equals("DATA", StringComparison.OrdinalIgnoreCase)
             gp.WriteRaster(out_raster, gp.Local({in_raster}, True, False, Function(v)
                                                                               Dim rule As Double() = rules.FirstOrDefault(Function(x) x(0) <= v(0) AndAlso v(0) <= x(1))
-                                                                              Return If(rule IsNot Nothing, rule(2), If(keep, v(0), Double.NaN))
+                                                                              Return If(rule IsNot Nothing, rule(2), Double.NaN)
                                                                           End Function))
         End Sub
     End Class
