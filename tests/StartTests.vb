@@ -64,4 +64,17 @@ Public Class StartTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub AChangeOfTheDocumentIsShownWhileTheWholeListingIsSelected()
+        Dim host As ArcMapWindow = StartHost()
+        host.Show()
+        host.Size = New Drawing.Size(300, 90)
+        host.Listing.Focus()
+        host.Listing.SelectAll()
+        Application.DoEvents()
+        host.App.MxDocument.FocusMap.Name = "Changed Map"
+        host.App.MxDocument.UpdateContents()
+        Assert.Contains("Map: Changed Map", host.Listing.Text)
+    End Sub
+
 End Class

@@ -29,9 +29,10 @@ Public Class ArcMapWindow
         ShowDocument()
     End Sub
 
+    ''' <summary>The selection is dropped first: Mono's TextBox fails to replace a selected text.</summary>
     Private Sub ShowDocument()
-        Listing.Text = App.MxDocument.Listing()
         Listing.Select(0, 0)
+        Listing.Text = App.MxDocument.Listing()
     End Sub
 
     Private Sub AddItems(ByVal items As ToolStripItemCollection, ByVal menu As BaseMenu)
