@@ -307,16 +307,17 @@ Public Class ProjSetupDialog
             'replaces the county feature class with a query based class
             pFeatCursor1 = State_Boundary.Search(pSpatialFilterClass, True)
             pFeature1 = pFeatCursor1.NextFeature
-            ' cntyExtent is reset for each study area feature, so after the loop it covers only
-            ' the boundaries that intersect the last feature. If no boundary intersects, pFeature1
-            ' is Nothing and this line throws.
-            cntyExtent = pFeature1.Extent
+            ' cntyExtent starts at the first boundary found and grows over the boundaries that
+            ' intersect any study area feature. A feature that no boundary intersects adds nothing.
+            If cntyExtent Is Nothing AndAlso pFeature1 IsNot Nothing Then cntyExtent = pFeature1.Extent
             Do Until pFeature1 Is Nothing
                 cntyExtent.Union(pFeature1.Extent)
                 pFeature1 = pFeatCursor1.NextFeature
             Loop
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor1) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeatCursor1)
             pFeature = pFeatCursor.NextFeature
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeatCursor)
 
         'create the feature layer based on the locator boundary feature class
         pfeatureLayer = New FeatureLayer
@@ -358,6 +359,8 @@ Public Class ProjSetupDialog
         polyFillSymbol.Style = esriSimpleFillStyle.esriSFSHollow
         psimpRender.Symbol = polyFillSymbol
         'add to the locator map focus map for focus of locator map
+        ' With no boundary touching the study area, the locator shows the study area's extent.
+        If cntyExtent Is Nothing Then cntyExtent = qextent
         cntyExtent.Expand(50000, 50000, False)
 
         ' This sets the locator map's extent only because ActiveView is still pLocMap. It must
@@ -393,7 +396,7 @@ Public Class ProjSetupDialog
         Dim pGraphicsContainer As IGraphicsContainer = pPageLayout
         Dim pActiveView As IActiveView = CType(pPageLayout, IActiveView)
         Dim pMapFrame As IMapFrame = CType(pElement, IMapFrame)
-        gcUID.Value = "esriCore.AlternatingScaleBar"
+        gcUID.Value = "esriCarto.AlternatingScaleBar"
         Dim pMapSurround As IMapSurround = New AlternatingScaleBar
         Dim pMapSurroundFrame As IMapSurroundFrame = pMapFrame.CreateSurroundFrame(gcUID, pMapSurround)
 
@@ -420,7 +423,7 @@ Public Class ProjSetupDialog
         Dim pGraphicsContainer As IGraphicsContainer = pPageLayout
         Dim pActiveView As IActiveView = CType(pPageLayout, IActiveView)
         Dim pMapFrame As IMapFrame = CType(pElement, IMapFrame)
-        gcUID.Value = "esriCore.MarkerNorthArrow"
+        gcUID.Value = "esriCarto.MarkerNorthArrow"
         Dim pMapSurround As IMapSurround = New MarkerNorthArrow
         Dim pMapSurroundFrame As IMapSurroundFrame = pMapFrame.CreateSurroundFrame(gcUID, pMapSurround)
 
@@ -452,7 +455,6 @@ Public Class ProjSetupDialog
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
         'select folder for project
         Dim pFileDialog As New FolderBrowserDialog
-        ' Items are appended without clearing, so picking a folder twice lists each dataset twice.
         If pFileDialog.ShowDialog() = DialogResult.OK Then
             tb_HomeDir.Text = pFileDialog.SelectedPath
             'to use later in the code, for simplicity
@@ -477,6 +479,10 @@ Public Class ProjSetupDialog
             Dim pEnumDS As IEnumDataset
             pEnumDS = pDataSet.Subsets
             pDataSet2 = pEnumDS.Next
+            ' The lists are emptied first, so they hold only the datasets of the folder picked last.
+            cb_SA_FC.Items.Clear()
+            cb_locBnd.Items.Clear()
+            cb_hillshade.Items.Clear()
             Do Until pDataSet2 Is Nothing
                 ' Categories are compared as exact strings. Feature classes go into both the study
                 ' area and the locator lists, and datasets of any other category are skipped.

@@ -130,8 +130,8 @@ Public Class support
         'fieldName - field name where value gets placed
         Dim pFC As ESRI.ArcGIS.Geodatabase.IFeature = Nothing
         ' Writes val into fieldName of only the first row the cursor returns, in a table inside
-        ' Data\Eco_Soc_Values.gdb. All exceptions are swallowed, so an empty table or a missing
-        ' field leaves the table unchanged with no report.
+        ' Data\Eco_Soc_Values.gdb. An empty table or a missing field leaves the table unchanged,
+        ' ends the edit session without saving and throws to the caller.
         Dim pFClass As IFeatureClass = Nothing
         Dim msWorkspace As IFeatureWorkspace = Nothing
         Dim msWorkspace_ws As IWorkspace = Nothing
@@ -142,11 +142,12 @@ Public Class support
         Dim bToVers As Boolean = True
         Dim pQueryFilt As IQueryFilter = Nothing
         Dim pRowToModify As IRow = Nothing
+        Dim pve As IWorkspaceEdit = Nothing
+        Dim _UpdateCursor As ICursor = Nothing
         Try
             pQueryFilt = New QueryFilter
             msWorkspace = openFGDB("/Data/Eco_Soc_Values.gdb")
             ' Start the editing session and the operation
-            Dim pve As IWorkspaceEdit
             Dim pMUWS As IMultiuserWorkspaceEdit = Nothing
             Dim edited As Boolean = False
 
@@ -165,7 +166,7 @@ Public Class support
 
             ' Recycling is off, so the fetched row is a separate object that UpdateRow can write
             ' back.
-            Dim _UpdateCursor As ICursor = pTable.Update(pQueryFilt, False)
+            _UpdateCursor = pTable.Update(pQueryFilt, False)
             pRowToModify = _UpdateCursor.NextRow
             pRowToModify.Value(theField) = val
             _UpdateCursor.UpdateRow(pRowToModify)
@@ -178,8 +179,10 @@ Public Class support
 
 
         Catch ex As Exception
-
+            If pve IsNot Nothing AndAlso pve.IsBeingEdited() Then pve.StopEditing(False)
+            Throw
         Finally
+            If _UpdateCursor IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_UpdateCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_UpdateCursor)
             If System.Runtime.InteropServices.Marshal.IsComObject(pTable) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pTable)
             pTable = Nothing
             pQueryFilt = Nothing
@@ -256,6 +259,9 @@ Public Class support
                         ' layer is deleted, so the raster can later be overwritten or deleted.
                         pDataLayer.Disconnect()
                         pSVMap.DeleteLayer(ResampRas)
+                        ' The deletion shifts the later indexes, so the enumeration starts again.
+                        theLayers = pSVMap.Layers(theUID, True)
+                        idx = -1
                     End If
                     aLayer = theLayers.Next
                     idx += 1
@@ -778,7 +784,7 @@ Public Class support
         'outFeat - output feature class, all survey pnts
         '----------------------------------------------------------------
         Dim pMxApplication As IMxApplication
-        ' Exceptions are swallowed, so a failed selection returns Nothing.
+        ' A failed selection returns an error text.
         Dim pMxDocument As IMxDocument
         pMxDocument = m_application.Document
         Dim pPageLayout As IPageLayout
@@ -801,7 +807,7 @@ Public Class support
             System.GC.WaitForPendingFinalizers()
 
         Catch ex As Exception
-
+            Returnstring = "Error in selSurvPnts " & ex.Message
         Finally
             gp = Nothing
 
@@ -844,7 +850,7 @@ Public Class support
             System.GC.WaitForPendingFinalizers()
 
         Catch ex As Exception
-
+            returnString = "Error in selValAlloc " & ex.Message
         Finally
             gp = Nothing
 
@@ -879,7 +885,7 @@ Public Class support
             System.GC.WaitForPendingFinalizers()
 
         Catch ex As Exception
-
+            returnString = "Error in sumValAllocSel " & ex.Message
         Finally
             gp = Nothing
 
@@ -1345,7 +1351,7 @@ Public Class support
         Dim theMessage As String = Nothing
         ' Opens the geodatabase on every call, one row per call. Returns Nothing on success,
         ' because the function falls through without assigning a result.
-        Dim theCur As ICursor
+        Dim theCur As ICursor = Nothing
         Dim pws As IWorkspace = Nothing
         Try
             pws = openFGDB(fgdb)
@@ -1369,6 +1375,7 @@ Public Class support
             theMessage = "Error in insData " & ex.Message
             Return theMessage
         Finally
+            If theCur IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(theCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(theCur)
             If System.Runtime.InteropServices.Marshal.IsComObject(pws) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pws)
             pws = Nothing
         End Try

@@ -241,7 +241,7 @@ Public Class VMMForm
         tb_ValType_VMM.Select(tb_ValType_VMM.Find("Spiritual"), tb_ValType_VMM.Find("Therapeutic") - tb_ValType_VMM.Find("Spiritual") - 1)
         tb_ValType_VMM.SelectionBullet = True
         tb_ValType_VMM.SelectionIndent = 20
-        tb_ValType_VMM.Select(tb_ValType_VMM.Find("Therapeutic"), tb_ValType_VMM.Find("."))
+        tb_ValType_VMM.Select(tb_ValType_VMM.Find("Therapeutic"), tb_ValType_VMM.TextLength - tb_ValType_VMM.Find("Therapeutic"))
         tb_ValType_VMM.SelectionBullet = True
         tb_ValType_VMM.SelectionIndent = 20
 

@@ -332,7 +332,6 @@ Public Class VMMMap
         Dim layerName As String
         Dim pPageLayout As IPageLayout = pDoc.PageLayout
         Dim activeView As IActiveView = pPageLayout
-        Dim pMap As IMap = pDoc.FocusMap
         Dim pGraphicsContainer As IGraphicsContainer = pPageLayout
 
         activeView.FocusMap = pSVMap
@@ -346,7 +345,7 @@ Public Class VMMMap
         layerName = "Recreation" Or layerName = "Spiritual" Or layerName = "Therapeutic" Then
             Dim pRasterLayer As IRasterLayer
             pRasterLayer = pSVMap.Layer(0)
-            pMap.DeleteLayer(pRasterLayer)
+            pSVMap.DeleteLayer(pRasterLayer)
         End If
 
         If pTVTElement IsNot Nothing Then
@@ -403,7 +402,7 @@ Public Class VMMMap
         Dim pElement As IElement = DirectCast(pGCont.FindFrame(pDoc.FocusMap), IElement)
 
         Dim pUID As New ESRI.ArcGIS.esriSystem.UID
-        pUID.Value = "esriCore.Legend"
+        pUID.Value = "esriCarto.Legend"
 
         Dim pLegend As ILegend = New Legend
         pLegend.Title = "Value Index"

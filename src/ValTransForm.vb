@@ -40,8 +40,8 @@ Public Class ValTransForm
     ''' </summary>
     Private Sub btn_Run_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Run.Click
         tb_mess.Text = "Process starting " & Now() & vbNewLine
-        ' The application stays hidden while processing. Both the success path and the Catch path
-        ' make it visible again before mapping.
+        ' The application stays hidden while processing. The success path and the Catch path make
+        ' it visible again before mapping, and so does the exit for an existing results database.
         GlobalMod.m_application.Visible = False
         Dim rtn As Integer
         Dim RstrNameStats As String
@@ -203,6 +203,7 @@ Public Class ValTransForm
             If sResultsPath Is Nothing = False Then
                 'there was an error when creating the results geodatabase
                 tb_mess.AppendText(vbNewLine & sResultsPath & Now() & vbNewLine)
+                GlobalMod.m_application.Visible = True
                 Exit Sub
             Else
                 'the results geodatabase was created
@@ -242,6 +243,8 @@ Public Class ValTransForm
             fileNameSourcTbl = pRow.Value(pRow.Fields.FindField("DTR"))
             fileNameDestinStr = pRow.Value(pRow.Fields.FindField("DTW"))
             IntStr = pRow.Value(pRow.Fields.FindField("INT"))
+            If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pWS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWS)
 
             elevRS = Nothing
             SlopeRS = Nothing
@@ -532,7 +535,7 @@ Public Class ValTransForm
         Me.tb_ValType_Tran.Select(Me.tb_ValType_Tran.Find("Spiritual"), Me.tb_ValType_Tran.Find("Therapeutic") - Me.tb_ValType_Tran.Find("Spiritual") - 1)
         Me.tb_ValType_Tran.SelectionBullet = True
         Me.tb_ValType_Tran.SelectionIndent = 20
-        Me.tb_ValType_Tran.Select(Me.tb_ValType_Tran.Find("Therapeutic"), Me.tb_ValType_Tran.Find("."))
+        Me.tb_ValType_Tran.Select(Me.tb_ValType_Tran.Find("Therapeutic"), Me.tb_ValType_Tran.TextLength - Me.tb_ValType_Tran.Find("Therapeutic"))
         Me.tb_ValType_Tran.SelectionBullet = True
         Me.tb_ValType_Tran.SelectionIndent = 20
 

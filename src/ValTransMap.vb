@@ -425,12 +425,6 @@ Public Class ValTransMap
         pPagelayout = pDoc.PageLayout
         pActiveView = pPagelayout
 
-        ' Get the current focused map
-        Dim pMap As esriCarto.IMap
-        ' pMap is read before the focus changes to pSVMap. The layer deletion below goes through
-        ' this map.
-        pMap = pDoc.FocusMap
-
         'Change the PageLayout focusmap to the correct
         'group map if it is not as this affects how the 
         'frame size will be sorted later
@@ -458,7 +452,7 @@ Public Class ValTransMap
 
             Dim pRsLyr As esriCarto.IRasterLayer
             pRsLyr = pSVMap.Layer(0)
-            pMap.DeleteLayer(pRsLyr)
+            pSVMap.DeleteLayer(pRsLyr)
 
         End If
 
@@ -537,7 +531,7 @@ Public Class ValTransMap
 
         ' Create legend
         Dim pLegendUID As New esriSystem.UID
-        pLegendUID.Value = "esriCore.Legend"
+        pLegendUID.Value = "esriCarto.Legend"
         Dim pMapSurround As esriCarto.IMapSurround = New esriCarto.Legend
         Dim pLegend As esriCarto.ILegend = CType(pMapSurround, esriCarto.ILegend)
         pLegend.Title = "Value Index"

@@ -73,7 +73,8 @@ Friend Module Driver
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
-    ''' <summary>New SolVES Project on the home folder: the folder button, then OK.</summary>
+    ''' <summary>New SolVES Project on the home folder: the folder button, then OK, and Cancel
+    ''' where OK fails.</summary>
     Public Function SetUpProject(ByVal host As ArcMapWindow, ByVal home As String) As Dialogs
         Dim answers As New Dialogs(
             Sub(dialog)
@@ -83,6 +84,7 @@ Friend Module Driver
                 Find(Of TextBox)(dialog, "tb_LocBnd_Name").Text = "States"
                 Press(dialog, "PictureBox1")
                 Press(dialog, "OK_Button")
+                If dialog.Visible Then Press(dialog, "Cancel_Button")
             End Sub,
             Sub(folderDialog) ChooseFolder(folderDialog, home))
         MenuItem(host, "SolVES", "Project Setup", "New SolVES Project").PerformClick()

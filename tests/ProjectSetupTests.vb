@@ -40,6 +40,17 @@ Public Class ProjectSetupTests
     End Sub
 
     <Fact>
+    Public Sub TheLocatorMapFramesTheBoundariesThatTouchAnyStudyAreaFeature()
+        Dim host As ArcMapWindow = StartHost()
+        Dim home As String = NewHome()
+        IO.File.AppendAllText(Path.Combine(home, "Data", "Eco_Soc_Values.gdb", "Study_Area.txt"),
+            "2" & vbTab & "POLYGON ((550000 4000000, 555000 4000000, 555000 4005000, 550000 4000000))" & vbTab & "East Unit" & vbLf &
+            "3" & vbTab & "POLYGON ((600000 4100000, 605000 4100000, 605000 4105000, 600000 4100000))" & vbTab & "North Unit" & vbLf)
+        Assert.Empty(SetUpProject(host, home).Messages)
+        Assert.Contains("Map: Locator Map (focus)" & Environment.NewLine & "  Extent: (420000, 3930000, 630000, 4080000)", host.Listing.Text)
+    End Sub
+
+    <Fact>
     Public Sub OkWithoutAHomeFolderReportsTheErrorAndTheHostKeepsRunning()
         Dim host As ArcMapWindow = StartHost()
         Using answers As New Dialogs(Sub(dialog)

@@ -1,4 +1,5 @@
 Imports ArcMap
+Imports ESRI.ArcGIS.Carto
 Imports SolVES_V1
 
 Public Class ValueTransferTests
@@ -37,7 +38,12 @@ Public Class ValueTransferTests
         Dim host As ArcMapWindow = StartHost()
         Dim home As String = NewHome()
         SetUpProject(host, home)
+        Dim valueMap As IMap = CType(GetType(support).Assembly.GetType("SolVES_V1.GlobalMod").GetField("pSVMap", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), IMap)
+        valueMap.AddLayer(New RasterLayer With {.Name = "DTW_rs"})
+        valueMap.AddLayer(New RasterLayer With {.Name = "DTR_rs"})
         Assert.Empty(RunModel(host, "Recreation", "", "").Messages)
+        Assert.Contains("Layer: Hillshade (raster)", host.Listing.Text)
+        Assert.DoesNotContain("_rs", host.Listing.Text)
         Assert.Contains(" Value Transfer Mapping Transfer Model finished ", Find(Of TextBox)(OpenForm(Of ValTransForm)(), "tb_mess").Text)
         AssertTransferred(home, Path.Combine("ALL_SURVEYS_VT10.gdb", "Recreation.asc"), "All Surveys", "All Surveys", 10)
         Assert.Equal({"RecreationdtrStats", "RecreationdtwStats", "RecreationelevStats", "RecreationlandformStats", "RecreationLULCStats", "RecreationslopeStats"},
@@ -53,7 +59,7 @@ Public Class ValueTransferTests
     End Sub
 
     <Fact>
-    Public Sub MissingChoicesAndAMissingCoefficientsRowAreReported()
+    Public Sub MissingChoicesARepeatedChoiceAndAMissingCoefficientsRowAreReported()
         Dim host As ArcMapWindow = StartHost()
         Dim home As String = NewHome()
         SetUpProject(host, home)
@@ -62,6 +68,10 @@ Public Class ValueTransferTests
                      RunModel(host, "Aesthetic", "", "Oppose or Strongly Oppose").Messages.First())
         Assert.Equal("ERROR: Object reference not set to an instance of an object", RunModel(host, "Aesthetic", "Sport Fishing", "Favor or Strongly Favor").Messages.First())
         Assert.False(IO.File.Exists(Path.Combine(home, "Results", "SPORT_FISH_FAVOR_VT1.gdb", "Aesthetic.asc")))
+        RunModel(host, "Future", "", "")
+        Assert.Empty(RunModel(host, "Future", "", "").Messages)
+        Assert.Contains("A ALL_SURVEYS_VT5.gdb file exists.", Find(Of TextBox)(OpenForm(Of ValTransForm)(), "tb_mess").Text)
+        Assert.True(host.Visible)
     End Sub
 
     <Fact>
@@ -73,6 +83,8 @@ Public Class ValueTransferTests
         Call New VMMMap().saveMXD()
         Assert.Equal(host.Listing.Text, IO.File.ReadAllText(Path.Combine(home, "All_Surveys_Spiritual")))
         Call New support().writeValToTbl("Wilderness_Favor", "Subgroup", "SUBGROUP")
+        Assert.Equal("Wilderness_Favor", Rows(Path.Combine(home, "Data", "Eco_Soc_Values.gdb", "Subgroup.txt"))(0)("SUBGROUP"))
+        Assert.ThrowsAny(Of Exception)(Sub() Call New support().writeValToTbl("Hikers", "Subgroup", "GROUP_NAME"))
         Assert.Equal("Wilderness_Favor", Rows(Path.Combine(home, "Data", "Eco_Soc_Values.gdb", "Subgroup.txt"))(0)("SUBGROUP"))
         Call New ValTransMap().saveMXD()
         Assert.Contains("Layer: Spiritual (raster)", IO.File.ReadAllText(Path.Combine(home, "Wilderness_Favor_Spiritual")))

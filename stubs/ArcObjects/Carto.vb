@@ -531,6 +531,7 @@ Namespace ESRI.ArcGIS.Carto
         End Function
     End Class
 
+    <ProgId("esriCarto.AlternatingScaleBar")>
     Public Class AlternatingScaleBar
         Implements IMapSurround, IDescribed
 
@@ -543,6 +544,7 @@ Namespace ESRI.ArcGIS.Carto
         Property MarkerSymbol As ICharacterMarkerSymbol
     End Interface
 
+    <ProgId("esriCarto.MarkerNorthArrow")>
     Public Class MarkerNorthArrow
         Implements IMapSurround, IMarkerNorthArrow, IDescribed
         Public Property MarkerSymbol As ICharacterMarkerSymbol = New CharacterMarkerSymbol Implements IMarkerNorthArrow.MarkerSymbol
@@ -600,6 +602,7 @@ Namespace ESRI.ArcGIS.Carto
         Sub Refresh()
     End Interface
 
+    <ProgId("esriCarto.Legend")>
     Public Class Legend
         Implements IMapSurround, ILegend, IDescribed
         Private ReadOnly items As New List(Of ILegendItem)

@@ -35,6 +35,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub StopEditOperation()
         Sub HasEdits(ByRef pHasEdits As Boolean)
         Sub StopEditing(ByVal saveEdits As Boolean)
+        Function IsBeingEdited() As Boolean
     End Interface
 
     Public Interface IMultiuserWorkspaceEdit
@@ -185,6 +186,10 @@ Namespace ESRI.ArcGIS.Geodatabase
             edited.Clear()
             editing = False
         End Sub
+
+        Public Function IsBeingEdited() As Boolean Implements IWorkspaceEdit.IsBeingEdited
+            Return editing
+        End Function
 
         ''' <summary>Written at once, or when the edit session saves.</summary>
         Public Sub Write(ByVal table As TableData)

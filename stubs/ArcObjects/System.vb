@@ -1,4 +1,6 @@
 ' ArcObjects stand-in: the COM font (stdole) and the esriSystem helpers that the add-in calls.
+Imports System.Runtime.InteropServices
+
 Namespace stdole
 
     Public Interface IFontDisp
@@ -31,9 +33,23 @@ Namespace ESRI.ArcGIS.esriSystem
         End Sub
     End Class
 
-    ''' <summary>A class or interface id, as a "{guid}" or a ProgId.</summary>
+    ''' <summary>A class or interface id, as a "{guid}" or a ProgId. A ProgId must be registered,
+    ''' here the ProgId attribute of a stand-in class; any other throws, as in the registry.</summary>
     Public Class UID
+        Private id As Object
+
         Public Property Value As Object
+            Get
+                Return id
+            End Get
+            Set(ByVal newValue As Object)
+                Dim text As String = CStr(newValue)
+                If Not text.StartsWith("{") AndAlso Not GetType(UID).Assembly.GetTypes().Any(Function(t) t.GetCustomAttributes(GetType(ProgIdAttribute), False).Cast(Of ProgIdAttribute)().Any(Function(a) String.Equals(a.Value, text, StringComparison.OrdinalIgnoreCase))) Then
+                    Throw New COMException("Invalid class string " & text)
+                End If
+                id = newValue
+            End Set
+        End Property
     End Class
 
     Public Interface IName
