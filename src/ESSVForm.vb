@@ -20,14 +20,14 @@ Public Class ESSVForm
         Dim PubUse As String = cb_PubUse.Text
         Dim AttPref As String = cb_AttPref.Text
         Dim ssvidNm As String = Nothing
-        Dim cls As New VMMMap
+        Dim vmm As New VMMMap
         gp = New Geoprocessor
 
         Try
 
             'clear standalone layers
             'CLEARS ALL PREVIOUS LAYERS FROM CURRENT MAP
-            cls.removePrev()
+            vmm.removePrev()
             ' Exit For after the removal matters because removing a table shifts the later
             ' indexes, so the loop must not go on with j.
             Dim pStTabColl2 As IStandaloneTableCollection = pSVMap
@@ -217,7 +217,7 @@ Public Class ESSVForm
     ''' Toggles the help panel. The form widens to 700 so Panel2 can show one of three help boxes,
     ''' and narrows back to 375 when hidden.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bt_help.Click
+    Private Sub bt_help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bt_help.Click
         If SplitContainer1.Panel2Collapsed = True Then
             'show help
             bt_help.Text = "Hide Help"
