@@ -1,7 +1,6 @@
 Imports System.Windows.Forms
 Imports System.IO
 Imports ESRI.ArcGIS.ArcMapUI
-Imports ESRI.ArcGIS.ADF.CATIDs
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
@@ -43,12 +42,10 @@ Public Class ValTransForm
         ' The application stays hidden while processing. The success path and the Catch path make
         ' it visible again before mapping, and so does the exit for an existing results database.
         GlobalMod.m_application.Visible = False
-        Dim rtn As Integer
+        Dim valueTypeNum As Integer
         Dim RstrNameStats As String
         Dim gp As ESRI.ArcGIS.Geoprocessor.Geoprocessor
-        Dim strResampledFlNm As String
-        Dim pDataset As IDataset
-        Dim pRasterDataset As IRasterDataset
+        Dim strMsg As String
         Dim ValueType As String
         Dim public_use As String
         Dim per_attitude As String
@@ -68,7 +65,6 @@ Public Class ValTransForm
         gp = New ESRI.ArcGIS.Geoprocessor.Geoprocessor
 
         'begin value transfer analysis
-        Dim pFWorkspace As IFeatureWorkspace = Nothing
         Dim pWorkspaceFact As IWorkspaceFactory = Nothing
 
 
@@ -99,32 +95,32 @@ Public Class ValTransForm
             'assign value field names
             Select Case ValueType
                 Case "Aesthetic"
-                    ' The numbers follow the order of the value type drop-down. rtn is used as the
-                    ' numeric VALUE_TYPE in the coefficient query and as the suffix of the results
-                    ' name, e.g. Recreation gives 10.
-                    rtn = 1
+                    ' The numbers follow the order of the value type drop-down. valueTypeNum is used
+                    ' as the numeric VALUE_TYPE in the coefficient query and as the suffix of the
+                    ' results name, e.g. Recreation gives 10.
+                    valueTypeNum = 1
                 Case "Biodiversity"
-                    rtn = 2
+                    valueTypeNum = 2
                 Case "Cultural"
-                    rtn = 3
+                    valueTypeNum = 3
                 Case "Economic"
-                    rtn = 4
+                    valueTypeNum = 4
                 Case "Future"
-                    rtn = 5
+                    valueTypeNum = 5
                 Case "Historic"
-                    rtn = 6
+                    valueTypeNum = 6
                 Case "Intrinsic"
-                    rtn = 7
+                    valueTypeNum = 7
                 Case "Learning"
-                    rtn = 8
+                    valueTypeNum = 8
                 Case "Life Sustaining"
-                    rtn = 9
+                    valueTypeNum = 9
                 Case "Recreation"
-                    rtn = 10
+                    valueTypeNum = 10
                 Case "Spiritual"
-                    rtn = 11
+                    valueTypeNum = 11
                 Case "Therapeutic"
-                    rtn = 12
+                    valueTypeNum = 12
             End Select
 
             'assign public use option abbreviations
@@ -174,16 +170,16 @@ Public Class ValTransForm
                 'no attitude or preference was selected
                 user_group_back = "All Surveys"
                 ' For example, Cultural with no public use gives "ALL_SURVEYS_VT3".
-                value_transfer_concat = "ALL_SURVEYS_VT" & rtn
+                value_transfer_concat = "ALL_SURVEYS_VT" & valueTypeNum
 
             ElseIf public_use <> "" And per_attitude = "Favor or Strongly Favor" Then
                 ' This is the layer group label, e.g. "Favor or Strongly Favor Sport Fishing".
                 user_group_back = per_attitude & " " & public_use
-                value_transfer_concat = public_use_back & "_FAVOR_VT" & rtn
+                value_transfer_concat = public_use_back & "_FAVOR_VT" & valueTypeNum
 
             ElseIf public_use <> "" And per_attitude = "Oppose or Strongly Oppose" Then
                 user_group_back = per_attitude & " " & public_use
-                value_transfer_concat = public_use_back & "_OPPOSE_VT" & rtn
+                value_transfer_concat = public_use_back & "_OPPOSE_VT" & valueTypeNum
 
             End If
 
@@ -212,15 +208,10 @@ Public Class ValTransForm
 
             Dim ElevStr As String = Nothing
             Dim SlopeStr As String = Nothing
-            Dim fileNameSourcTbl As String = Nothing
-            Dim fileNameDestinStr As String = Nothing
+            Dim DTRStr As String = Nothing
+            Dim DTWStr As String = Nothing
             Dim IntStr As String = Nothing
-            Dim elevRS As IRaster
-            Dim SlopeRS As IRaster
-            Dim DTRRS As IRaster
-            Dim DTWRS As IRaster
-            Dim ExtentRS As IRaster
-            Dim RstrNameRecl As String
+            Dim strRemap As String
             Dim rasterCalcInputs As String
 
             tb_mess.AppendText(" Creating coefficients " & Now() & vbNewLine)
@@ -228,7 +219,7 @@ Public Class ValTransForm
             ' Each combo box is a DropDownList, so the quoted values are always an item text or
             ' "All Surveys". VALUE_TYPE is numeric and left unquoted.
             pQueryFilt.WhereClause = "PUBLIC_USE = '" & public_use & "' and ATTITUDE = '" & _
-            per_attitude & "' and VALUE_TYPE = " & rtn
+            per_attitude & "' and VALUE_TYPE = " & valueTypeNum
             Dim pWS As IFeatureWorkspace = support.openFGDB("/Data/Eco_Soc_Values.gdb")
             Dim pTbl As ITable = pWS.OpenTable("Coefficients")
             Dim pCursor As ESRI.ArcGIS.Geodatabase.ICursor = pTbl.Search(pQueryFilt, False)
@@ -236,63 +227,57 @@ Public Class ValTransForm
             ' line throws, and the Catch path runs.
             Dim pRow As IRow = pCursor.NextRow()
 
-            ' These strings are put verbatim into the weighted sum as weights. fileNameSourcTbl
-            ' holds the DTR coefficient and fileNameDestinStr holds the DTW coefficient.
+            ' These strings are put verbatim into the weighted sum as weights.
             ElevStr = pRow.Value(pRow.Fields.FindField("ELEV"))
             SlopeStr = pRow.Value(pRow.Fields.FindField("Slope"))
-            fileNameSourcTbl = pRow.Value(pRow.Fields.FindField("DTR"))
-            fileNameDestinStr = pRow.Value(pRow.Fields.FindField("DTW"))
+            DTRStr = pRow.Value(pRow.Fields.FindField("DTR"))
+            DTWStr = pRow.Value(pRow.Fields.FindField("DTW"))
             IntStr = pRow.Value(pRow.Fields.FindField("INT"))
             If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
             If System.Runtime.InteropServices.Marshal.IsComObject(pWS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pWS)
 
-            elevRS = Nothing
-            SlopeRS = Nothing
-            DTRRS = Nothing
-            DTWRS = Nothing
-            ExtentRS = Nothing
             tb_mess.AppendText(" Resampling landscape data " & Now() & vbNewLine)
             ' The same argument, 450, is passed for all four layers. The weighted sum below reads
             ' their outputs from scratch.gdb as dem_rs, slope_rs, dtr_rs and dtw_rs.
-            strResampledFlNm = support.resampleDS("DEM", 450)
-            strResampledFlNm = strResampledFlNm & " " & support.resampleDS("Slope", 450)
-            strResampledFlNm = strResampledFlNm & " " & support.resampleDS("DTR", 450)
-            strResampledFlNm = strResampledFlNm & " " & support.resampleDS("DTW", 450)
-            tb_mess.AppendText(strResampledFlNm & vbNewLine)
+            strMsg = support.resampleDS("DEM", 450)
+            strMsg = strMsg & " " & support.resampleDS("Slope", 450)
+            strMsg = strMsg & " " & support.resampleDS("DTR", 450)
+            strMsg = strMsg & " " & support.resampleDS("DTW", 450)
+            tb_mess.AppendText(strMsg & vbNewLine)
 
             tb_mess.AppendText(" Creating Extent " & Now() & vbNewLine)
             ' Every DEM cell between -100000 and 100000 becomes 1. Weighting this constant raster
             ' by INT adds the intercept to each cell, e.g. INT 12.5 adds 12.5 everywhere.
-            RstrNameRecl = "-100000 100000 1"
-            support.reclass("\Scratch\scratch.gdb\DEM_RS", "\Scratch\scratch.gdb\Extent", RstrNameRecl)
+            strRemap = "-100000 100000 1"
+            support.reclass("\Scratch\scratch.gdb\DEM_RS", "\Scratch\scratch.gdb\Extent", strRemap)
 
             tb_mess.AppendText(" Calculating weighted sum " & Now() & vbNewLine)
-            Dim waterWS As New WeightedSum
+            Dim pWeightedSum As New WeightedSum
             ' Input format is "raster VALUE weight" entries separated by semicolons. The result is
             ' ELEV·dem + Slope·slope + DTR·dtr + DTW·dtw + INT·1 per cell.
             rasterCalcInputs = GlobalMod.HomeDir & "\Scratch\scratch.gdb\dem_rs VALUE " & ElevStr & _
                 "; " & GlobalMod.HomeDir & "\Scratch\scratch.gdb\slope_rs VALUE " & SlopeStr & "; " & _
-                GlobalMod.HomeDir & "\Scratch\scratch.gdb\dtr_rs VALUE " & fileNameSourcTbl & "; " & _
-                GlobalMod.HomeDir & "\Scratch\scratch.gdb\dtw_rs VALUE " & fileNameDestinStr & "; " & _
+                GlobalMod.HomeDir & "\Scratch\scratch.gdb\dtr_rs VALUE " & DTRStr & "; " & _
+                GlobalMod.HomeDir & "\Scratch\scratch.gdb\dtw_rs VALUE " & DTWStr & "; " & _
                 GlobalMod.HomeDir & "\Scratch\scratch.gdb\extent VALUE " & IntStr
-            waterWS.in_rasters = rasterCalcInputs
-            waterWS.out_raster = GlobalMod.HomeDir & "\Scratch\scratch.gdb\Weighted"
+            pWeightedSum.in_rasters = rasterCalcInputs
+            pWeightedSum.out_raster = GlobalMod.HomeDir & "\Scratch\scratch.gdb\Weighted"
             ' The mask limits the weighted output to the study area feature class named by
             ' SAFCName.
             gp.SetEnvironmentValue("mask", GlobalMod.HomeDir & "\Data\Eco_Soc_Values.gdb\" & GlobalMod.SAFCName)
-            gp.Execute(waterWS, Nothing)
+            gp.Execute(pWeightedSum, Nothing)
             tb_mess.AppendText(gp.GetMessages(Nothing) & vbNewLine)
 
             tb_mess.AppendText(" Reclassifying weighted grid " & Now() & vbNewLine)
             ' Weighted values are binned into classes 0–10 ten units wide, e.g. 37.2 gives 4,
             ' anything below 5 gives 0, and 95 or more gives 10. The output raster is named after
             ' the value type.
-            RstrNameRecl = _
+            strRemap = _
             "-100000 4.999999 0; 5 14.999999 1; 15 24.999999 2; 25 34.999999 3; 35 44.999999 4; 45 54.999999 5; " & _
             "55 64.999999 6; 65 74.999999 7; 75 84.999999 8; 85 94.999999 9; 95 100000 10;"
-            strResampledFlNm = support.reclass("\Scratch\scratch.gdb\Weighted", "\Results\" & value_transfer_concat & _
-            ".gdb\" & ValueType, RstrNameRecl)
-            tb_mess.AppendText(strResampledFlNm & vbNewLine)
+            strMsg = support.reclass("\Scratch\scratch.gdb\Weighted", "\Results\" & value_transfer_concat & _
+            ".gdb\" & ValueType, strRemap)
+            tb_mess.AppendText(strMsg & vbNewLine)
 
             'Setting up environment
             'start zonal statistics
@@ -301,49 +286,49 @@ Public Class ValTransForm
             ' "\Results\SPORT_FISH_FAVOR_VT1.gdb\AestheticelevStats".
             RstrNameStats = "\Results\" & value_transfer_concat & ".gdb\" & ValueType
             'this is the full name of the zonal geometry
-            strResampledFlNm = support.zonStatTbl("\Data\Eco_Soc_Values.gdb\DEM", RstrNameStats & "elevStats", RstrNameStats)
-            strResampledFlNm = strResampledFlNm & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\Slope", RstrNameStats & "slopeStats", RstrNameStats)
-            strResampledFlNm = strResampledFlNm & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\DTR", RstrNameStats & "dtrStats", RstrNameStats)
-            strResampledFlNm = strResampledFlNm & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\DTW", RstrNameStats & "dtwStats", RstrNameStats)
-            strResampledFlNm = strResampledFlNm & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\Landform", RstrNameStats & "landformStats", RstrNameStats)
-            strResampledFlNm = strResampledFlNm & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\LULC", RstrNameStats & "LULCStats", RstrNameStats)
-            tb_mess.AppendText(strResampledFlNm & vbNewLine)
+            strMsg = support.zonStatTbl("\Data\Eco_Soc_Values.gdb\DEM", RstrNameStats & "elevStats", RstrNameStats)
+            strMsg = strMsg & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\Slope", RstrNameStats & "slopeStats", RstrNameStats)
+            strMsg = strMsg & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\DTR", RstrNameStats & "dtrStats", RstrNameStats)
+            strMsg = strMsg & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\DTW", RstrNameStats & "dtwStats", RstrNameStats)
+            strMsg = strMsg & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\Landform", RstrNameStats & "landformStats", RstrNameStats)
+            strMsg = strMsg & " " & support.zonStatTbl("\Data\Eco_Soc_Values.gdb\LULC", RstrNameStats & "LULCStats", RstrNameStats)
+            tb_mess.AppendText(strMsg & vbNewLine)
 
             ' The factor is passed with the new field. A mean of 100 m gives 328.08 ft, and 1000 m
             ' gives about 0.621 mi.
             Dim FeetPerMeter As Double = 3.2808399   ' conversion factor 1 meter = 3.2808399 feet, m to ft
-            Dim MeterPerMile As Double = 0.000621371192  ' conversion factor 1 meter = 0.000621371192 miles, m to mi
-            strResampledFlNm = support.addFld(RstrNameStats & "elevStats", "Mean_Feet", "Double", FeetPerMeter)
-            strResampledFlNm = strResampledFlNm & " " & support.addFld(RstrNameStats & "dtrStats", "Mean_Miles", "Double", MeterPerMile)
-            strResampledFlNm = strResampledFlNm & " " & support.addFld(RstrNameStats & "dtwStats", "Mean_Feet", "Double", FeetPerMeter)
-            tb_mess.AppendText(strResampledFlNm & vbNewLine)
+            Dim MilesPerMeter As Double = 0.000621371192  ' conversion factor 1 meter = 0.000621371192 miles, m to mi
+            strMsg = support.addFld(RstrNameStats & "elevStats", "Mean_Feet", "Double", FeetPerMeter)
+            strMsg = strMsg & " " & support.addFld(RstrNameStats & "dtrStats", "Mean_Miles", "Double", MilesPerMeter)
+            strMsg = strMsg & " " & support.addFld(RstrNameStats & "dtwStats", "Mean_Feet", "Double", FeetPerMeter)
+            tb_mess.AppendText(strMsg & vbNewLine)
 
             ' Joins the Majority class of each zone to the value field of the source raster.
-            strResampledFlNm = support.joinTbl(RstrNameStats & "LandformStats", "Majority", "\Data\Eco_Soc_Values.gdb\Landform", "value")
-            strResampledFlNm = strResampledFlNm & " " & support.joinTbl(RstrNameStats & "LULCStats", "Majority", "\Data\Eco_Soc_Values.gdb\LULC", "value")
-            tb_mess.AppendText(strResampledFlNm & vbNewLine)
+            strMsg = support.joinTbl(RstrNameStats & "LandformStats", "Majority", "\Data\Eco_Soc_Values.gdb\Landform", "value")
+            strMsg = strMsg & " " & support.joinTbl(RstrNameStats & "LULCStats", "Majority", "\Data\Eco_Soc_Values.gdb\LULC", "value")
+            tb_mess.AppendText(strMsg & vbNewLine)
 
             ' The source names used here differ only in case from those created above
             ' ("SlopeStats" vs "slopeStats"). File geodatabase names are case-insensitive. The
             ' destination names do not depend on the value type or user group.
-            strResampledFlNm = support.copyToSrc(RstrNameStats & "elevStats", "\Data\Eco_Soc_Values.gdb\ElevStats")
-            strResampledFlNm = strResampledFlNm & " " & support.copyToSrc(RstrNameStats & "dtrStats", "\Data\Eco_Soc_Values.gdb\dtrStats")
-            strResampledFlNm = strResampledFlNm & " " & support.copyToSrc(RstrNameStats & "dtwStats", "\Data\Eco_Soc_Values.gdb\dtwStats")
-            strResampledFlNm = strResampledFlNm & " " & support.copyToSrc(RstrNameStats & "SlopeStats", "\Data\Eco_Soc_Values.gdb\SlopeStats")
-            strResampledFlNm = strResampledFlNm & " " & support.copyToSrc(RstrNameStats & "LandformStats", "\Data\Eco_Soc_Values.gdb\LandformStats")
-            strResampledFlNm = strResampledFlNm & " " & support.copyToSrc(RstrNameStats & "LULCStats", "\Data\Eco_Soc_Values.gdb\LULCStats")
-            tb_mess.AppendText(strResampledFlNm & vbNewLine)
+            strMsg = support.copyToSrc(RstrNameStats & "elevStats", "\Data\Eco_Soc_Values.gdb\ElevStats")
+            strMsg = strMsg & " " & support.copyToSrc(RstrNameStats & "dtrStats", "\Data\Eco_Soc_Values.gdb\dtrStats")
+            strMsg = strMsg & " " & support.copyToSrc(RstrNameStats & "dtwStats", "\Data\Eco_Soc_Values.gdb\dtwStats")
+            strMsg = strMsg & " " & support.copyToSrc(RstrNameStats & "SlopeStats", "\Data\Eco_Soc_Values.gdb\SlopeStats")
+            strMsg = strMsg & " " & support.copyToSrc(RstrNameStats & "LandformStats", "\Data\Eco_Soc_Values.gdb\LandformStats")
+            strMsg = strMsg & " " & support.copyToSrc(RstrNameStats & "LULCStats", "\Data\Eco_Soc_Values.gdb\LULCStats")
+            tb_mess.AppendText(strMsg & vbNewLine)
 
             tb_mess.AppendText(" Deleting Scratch Files " & vbNewLine)
             ' Deleted only after reclassification and zonal statistics, which are the last steps
             ' to read these rasters.
-            strResampledFlNm = support.DeleteGeoDB("dem_rs")
-            strResampledFlNm = strResampledFlNm & " " & support.DeleteGeoDB("slope_rs")
-            strResampledFlNm = strResampledFlNm & " " & support.DeleteGeoDB("dtw_rs")
-            strResampledFlNm = strResampledFlNm & " " & support.DeleteGeoDB("dtr_rs")
-            strResampledFlNm = strResampledFlNm & " " & support.DeleteGeoDB("weighted")
-            strResampledFlNm = strResampledFlNm & " " & support.DeleteGeoDB("extent")
-            tb_mess.AppendText(strResampledFlNm & vbNewLine)
+            strMsg = support.DeleteGeoDB("dem_rs")
+            strMsg = strMsg & " " & support.DeleteGeoDB("slope_rs")
+            strMsg = strMsg & " " & support.DeleteGeoDB("dtw_rs")
+            strMsg = strMsg & " " & support.DeleteGeoDB("dtr_rs")
+            strMsg = strMsg & " " & support.DeleteGeoDB("weighted")
+            strMsg = strMsg & " " & support.DeleteGeoDB("extent")
+            tb_mess.AppendText(strMsg & vbNewLine)
 
             ' Made visible again before the result layers are added to the map.
             GlobalMod.m_application.Visible = True
@@ -363,7 +348,6 @@ Public Class ValTransForm
             workspace2 = pWorkspaceFact.OpenFromFile(strFileGDB, 0)
             pWorkspaceFact = Nothing
             workspace2 = Nothing
-            pDataset = Nothing
 
             GC.Collect()
 
@@ -385,10 +369,7 @@ Public Class ValTransForm
             workspaceEx = pWorkspaceFact.OpenFromFile(strFileGDB, 0)
 
             'Release raster dataset and workspace
-            pFWorkspace = Nothing
             pWorkspaceFact = Nothing
-            pRasterDataset = Nothing
-            pDataset = Nothing
 
             GC.Collect()
         Finally
