@@ -128,18 +128,12 @@ Public Class support
         'val = value to be used to update
         'tableNM - workspace and table to update
         'fieldName - field name where value gets placed
-        Dim pFC As ESRI.ArcGIS.Geodatabase.IFeature = Nothing
         ' Writes val into fieldName of only the first row the cursor returns, in a table inside
         ' Data\Eco_Soc_Values.gdb. An empty table or a missing field leaves the table unchanged,
         ' ends the edit session without saving and throws to the caller.
-        Dim pFClass As IFeatureClass = Nothing
         Dim msWorkspace As IFeatureWorkspace = Nothing
-        Dim msWorkspace_ws As IWorkspace = Nothing
         Dim pTable As ITable = Nothing
-        Dim iStep As Integer = 0
         Dim theField As Integer = 0
-        Dim bFromVers As Boolean = False
-        Dim bToVers As Boolean = True
         Dim pQueryFilt As IQueryFilter = Nothing
         Dim pRowToModify As IRow = Nothing
         Dim pve As IWorkspaceEdit = Nothing
@@ -148,7 +142,6 @@ Public Class support
             pQueryFilt = New QueryFilter
             msWorkspace = openFGDB("/Data/Eco_Soc_Values.gdb")
             ' Start the editing session and the operation
-            Dim pMUWS As IMultiuserWorkspaceEdit = Nothing
             Dim edited As Boolean = False
 
             pve = msWorkspace
@@ -208,7 +201,6 @@ Public Class support
         Dim pDataLayer As IDataLayer2 = Nothing
         Dim pRaster As IRaster = Nothing
         Try
-            Dim pMxApplication As IMxApplication
             Dim pMxDocument As IMxDocument
             Dim pPageLayout As IPageLayout
             Dim pActiveView As IActiveView
@@ -381,10 +373,8 @@ Public Class support
         ' inRaster and outRaster are paths under HomeDir. remap uses the tool's text form; for
         ' example, "1 10;2 20" maps 1 to 10 and 2 to 20.
         Dim Returnstring As String
-        Dim pFrameElement As IElement
         Dim Raster As IRaster = Nothing
         Dim pDataLayer As IDataLayer2 = Nothing
-        Dim pMxApplication As IMxApplication
         Dim pMxDocument As IMxDocument
         pMxDocument = m_application.Document
         Dim pPageLayout As IPageLayout
@@ -416,32 +406,32 @@ Public Class support
                 ' Compares with the last path segment of outRaster, which is the name the output
                 ' layer gets.
                 If layName = outRaster.Substring(outRaster.LastIndexOf("\") + 1) Then
-                    Dim maskRas As IRasterLayer
-                    maskRas = pSVMap.Layer(1)
-                    pDataLayer = maskRas
-                    Raster = maskRas.Raster
+                    Dim pRasLayer As IRasterLayer
+                    pRasLayer = pSVMap.Layer(1)
+                    pDataLayer = pRasLayer
+                    Raster = pRasLayer.Raster
                     pDataLayer.Disconnect()
-                    pSVMap.DeleteLayer(maskRas)
+                    pSVMap.DeleteLayer(pRasLayer)
 
                 End If
                 layName = pSVMap.Layer(1).Name
                 If layName = "Weighted" Then
-                    Dim maskRas As IRasterLayer
-                    maskRas = pSVMap.Layer(1)
-                    pDataLayer = maskRas
-                    Raster = maskRas.Raster
+                    Dim pRasLayer As IRasterLayer
+                    pRasLayer = pSVMap.Layer(1)
+                    pDataLayer = pRasLayer
+                    Raster = pRasLayer.Raster
                     pDataLayer.Disconnect()
-                    pSVMap.DeleteLayer(maskRas)
+                    pSVMap.DeleteLayer(pRasLayer)
 
                 End If
                 layName = pSVMap.Layer(1).Name
                 If layName = "Extent" Then
-                    Dim maskRas As IRasterLayer
-                    maskRas = pSVMap.Layer(1)
-                    pDataLayer = maskRas
-                    Raster = maskRas.Raster
+                    Dim pRasLayer As IRasterLayer
+                    pRasLayer = pSVMap.Layer(1)
+                    pDataLayer = pRasLayer
+                    Raster = pRasLayer.Raster
                     pDataLayer.Disconnect()
-                    pSVMap.DeleteLayer(maskRas)
+                    pSVMap.DeleteLayer(pRasLayer)
 
                 End If
                 'refresh map view and toc
@@ -520,10 +510,8 @@ Public Class support
         ' to inValRas and outRas, so "\x\Val" becomes Val1 to Val12. Messages from all runs are
         ' concatenated.
         Dim Returnstring As String = Nothing
-        Dim pFrameElement As IElement
         Dim Raster As IRaster = Nothing
         Dim pDataLayer As IDataLayer2 = Nothing
-        Dim pMxApplication As IMxApplication
         Dim pMxDocument As IMxDocument
         pMxDocument = m_application.Document
         Dim pPageLayout As IPageLayout
@@ -566,16 +554,16 @@ Public Class support
                 ' the next pass starts from index 0. Each pass removes one matching layer, so the
                 ' loop ends once no name matches.
                 Do Until aLayer Is Nothing
-                    Dim maskRas As IRasterLayer
+                    Dim pRasLayer As IRasterLayer
                     ' Substring(0, 3) throws on names shorter than 3 characters; this check skips
                     ' those layers.
                     If aLayer.Name.Length >= 3 Then
                         If aLayer.Name.Substring(0, 3) = "Max" Then
-                            maskRas = pSVMap.Layer(idx)
-                            pDataLayer = maskRas
-                            Raster = maskRas.Raster
+                            pRasLayer = pSVMap.Layer(idx)
+                            pDataLayer = pRasLayer
+                            Raster = pRasLayer.Raster
                             pDataLayer.Disconnect()
-                            pSVMap.DeleteLayer(maskRas)
+                            pSVMap.DeleteLayer(pRasLayer)
                             theLayers = pSVMap.Layers(theUID, True)
                             idx = -1
                         End If
@@ -783,7 +771,6 @@ Public Class support
         'inpFeat - input feature class, all survey ponts
         'outFeat - output feature class, all survey pnts
         '----------------------------------------------------------------
-        Dim pMxApplication As IMxApplication
         ' A failed selection returns an error text.
         Dim pMxDocument As IMxDocument
         pMxDocument = m_application.Document
@@ -826,7 +813,6 @@ Public Class support
         'sql - where clause, for the expression
         '----------------------------------------------------------------
         Dim returnString As String = Nothing
-        Dim pMxApplication As IMxApplication
         Dim pMxDocument As IMxDocument
         pMxDocument = m_application.Document
         Dim pPageLayout As IPageLayout
@@ -913,7 +899,6 @@ Public Class support
         Dim returnString As String = Nothing
         ' Not wrapped in Try, so a failed copy or selection throws to the caller. Concatenating
         ' onto Nothing starts from an empty string.
-        Dim pMxApplication As IMxApplication
         Dim pMxDocument As IMxDocument
         pMxDocument = m_application.Document
         Dim pPageLayout As IPageLayout
@@ -995,7 +980,6 @@ Public Class support
         'popFld - population field
 
         '-------------------------------------------------------------
-        Dim pMxApplication As IMxApplication
         ' Not wrapped in Try, so a missing input class such as inpFeat & 7 throws to the caller,
         ' and the remaining value types are not processed.
         Dim pMxDocument As IMxDocument
@@ -1060,12 +1044,12 @@ Public Class support
 
                 If aLayer.Name.Length >= 7 Then
                     If aLayer.Name.Substring(0, 7) = "KernelD" Then
-                        Dim maskRas As IRasterLayer
-                        maskRas = pSVMap.Layer(idx)
-                        pDataLayer = maskRas
-                        Raster = maskRas.Raster
+                        Dim pRasLayer As IRasterLayer
+                        pRasLayer = pSVMap.Layer(idx)
+                        pDataLayer = pRasLayer
+                        Raster = pRasLayer.Raster
                         pDataLayer.Disconnect()
-                        pSVMap.DeleteLayer(maskRas)
+                        pSVMap.DeleteLayer(pRasLayer)
                         theLayers = pSVMap.Layers(theUID, True)
                         idx = -1
                     End If
@@ -1142,7 +1126,6 @@ Public Class support
         'theSqrRt - name of the sqrr grids
         'theMaxGrid - name of the maxmin grids
         '-----------------------------------------------------------------
-        Dim pMxApplication As IMxApplication
         Dim pMxDocument As IMxDocument
         pMxDocument = m_application.Document
         Dim pPageLayout As IPageLayout
@@ -1212,25 +1195,25 @@ Public Class support
                 ' start with "Max" or "sqrt", the intermediate outputs of this function.
                 Do Until aLayer Is Nothing
 
-                    Dim maskRas As IRasterLayer
+                    Dim pRasLayer As IRasterLayer
                     If aLayer.Name.Length >= 3 Then
                         If aLayer.Name.Substring(0, 3) = "Max" Then
-                            maskRas = pSVMap.Layer(idx)
-                            pDataLayer = maskRas
-                            Raster = maskRas.Raster
+                            pRasLayer = pSVMap.Layer(idx)
+                            pDataLayer = pRasLayer
+                            Raster = pRasLayer.Raster
                             pDataLayer.Disconnect()
-                            pSVMap.DeleteLayer(maskRas)
+                            pSVMap.DeleteLayer(pRasLayer)
                             theLayers = pSVMap.Layers(theUID, True)
                             idx = -1
                         End If
                     End If
                     If aLayer.Name.Length >= 4 Then
                         If aLayer.Name.Substring(0, 4) = "sqrt" Then
-                            maskRas = pSVMap.Layer(idx)
-                            pDataLayer = maskRas
-                            Raster = maskRas.Raster
+                            pRasLayer = pSVMap.Layer(idx)
+                            pDataLayer = pRasLayer
+                            Raster = pRasLayer.Raster
                             pDataLayer.Disconnect()
-                            pSVMap.DeleteLayer(maskRas)
+                            pSVMap.DeleteLayer(pRasLayer)
                             theLayers = pSVMap.Layers(theUID, True)
                             idx = -1
                         End If
@@ -1478,12 +1461,12 @@ Public Class support
                     If aLayer.Name.Length >= 6 Then
                         If aLayer.Name = "PlusGrid" Or aLayer.Name = "NormGrid" Or aLayer.Name = "SqrtGrid" Or aLayer.Name = tempOut Then
 
-                            Dim maskRas As IRasterLayer
-                            maskRas = pSVMap.Layer(idx)
-                            pDataLayer = maskRas
-                            Raster = maskRas.Raster
+                            Dim pRasLayer As IRasterLayer
+                            pRasLayer = pSVMap.Layer(idx)
+                            pDataLayer = pRasLayer
+                            Raster = pRasLayer.Raster
                             pDataLayer.Disconnect()
-                            pSVMap.DeleteLayer(maskRas)
+                            pSVMap.DeleteLayer(pRasLayer)
                             theLayers = pSVMap.Layers(theUID, True)
                             idx = -1
                         End If
@@ -1502,15 +1485,11 @@ Public Class support
 
         Catch ex As Exception
             returnstring = "Error in valIndGrid " & ex.ToString
-
-            ' Leaves the Catch for the shared Return. Finally runs first, and the error text is
-            ' what gets returned.
-            GoTo 1
         Finally
             gp = Nothing
 
         End Try
-1:      Return returnstring
+        Return returnstring
 
     End Function
     Public Function valIndGrid100(ByVal normGrid As String, _
@@ -1588,12 +1567,12 @@ Public Class support
                     If aLayer.Name.Length >= 6 Then
                         If aLayer.Name = "PlusGrid100" Or aLayer.Name = "normGrid100" Or aLayer.Name = "SqrtGrid" Or aLayer.Name = tempOut Then
 
-                            Dim maskRas As IRasterLayer
-                            maskRas = pSVMap.Layer(idx)
-                            pDataLayer = maskRas
-                            Raster = maskRas.Raster
+                            Dim pRasLayer As IRasterLayer
+                            pRasLayer = pSVMap.Layer(idx)
+                            pDataLayer = pRasLayer
+                            Raster = pRasLayer.Raster
                             pDataLayer.Disconnect()
-                            pSVMap.DeleteLayer(maskRas)
+                            pSVMap.DeleteLayer(pRasLayer)
                             theLayers = pSVMap.Layers(theUID, True)
                             idx = -1
                         End If
@@ -1612,13 +1591,11 @@ Public Class support
 
         Catch ex As Exception
             returnstring = "Error valIndGrid100 " & ex.Message
-
-            GoTo 1
         Finally
             gp = Nothing
 
         End Try
-1:      Return returnstring
+        Return returnstring
     End Function
 
 
@@ -1663,7 +1640,6 @@ Public Class support
         ' Returns the success text unless an exception replaces it.
         Try
 
-            Dim pMxApplication As IMxApplication
             Dim pMxDocument As IMxDocument
             pMxDocument = m_application.Document
             Dim pPageLayout As IPageLayout
