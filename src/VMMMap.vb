@@ -56,7 +56,6 @@ Public Class VMMMap
             Dim pDataGraphT As IDataGraphT 'CartoUI   ' DataGraphT class
             Dim pDataGraphWindow2 As IDataGraphWindow2 'ArcMapUI
             pDoc = m_application.Document
-            Dim pMap As IMap = pDoc.FocusMap
 
             'open and modify the graph file
             pDataGraphT = New DataGraphTClass()
@@ -129,7 +128,6 @@ Public Class VMMMap
         Try
 
             'setup text formate , front ..
-            pFrontColor = New RgbColorClass
             pFrontColor.RGB = RGB(0, 0, 0)
 
             Dim pFont As stdole.IFontDisp = New stdole.StdFont
@@ -138,7 +136,6 @@ Public Class VMMMap
             pFont.Bold = True
 
             Dim pPoint As IPoint = New Point
-            pTextSymbol = New TextSymbolClass
             pTextSymbol.Font = pFont
             pTextSymbol.Color = pFrontColor
             ' The subgroup title sits at (14, 13) and the value-type title at (10, 13.8). Both are
@@ -389,17 +386,14 @@ Public Class VMMMap
     Private Sub AddLegend()
 
         Dim pGCont As IGraphicsContainer
-        Dim pGCont2 As IGraphicsContainer
         Dim pPageLayout As IPageLayout
         Dim pActiveView As IActiveView
         pPageLayout = pDoc.PageLayout
         pActiveView = pPageLayout
 
-        pGCont2 = pPageLayout
         pGCont = DirectCast(pDoc.PageLayout, IGraphicsContainer)
         Dim pMapFrame As IMapFrame = DirectCast(pGCont.FindFrame(pDoc.FocusMap), IMapFrame)
         pMapFrame.Border = Nothing
-        Dim pElement As IElement = DirectCast(pGCont.FindFrame(pDoc.FocusMap), IElement)
 
         Dim pUID As New ESRI.ArcGIS.esriSystem.UID
         pUID.Value = "esriCarto.Legend"
@@ -416,7 +410,7 @@ Public Class VMMMap
         pEnv.PutCoords(5.4, 0.8, 7.8, 4.8) 'xmin ymin xmax ymax
         pLegendElement.Geometry = pEnv
         pLegendElement.Activate(pActiveView.ScreenDisplay)
-        pGCont2.AddElement(pLegendElement, 0)
+        pGCont.AddElement(pLegendElement, 0)
         formLeg()   'for formating legend
     End Sub
     Public Sub formLeg()
@@ -426,7 +420,6 @@ Public Class VMMMap
 
         'for formating legend
         Dim pLegendFormat As LegendFormat = New LegendFormat
-        pLegendFormat = New LegendFormat
         pLegendFormat.HeadingGap = 20
         pLegendFormat.VerticalItemGap = 15
         Dim pLegend As ILegend = Nothing
@@ -441,7 +434,7 @@ Public Class VMMMap
         Dim pTextSym As ITextSymbol
 
         ' Uses the first legend found among the focus map's surrounds.
-        pLegendFormat.TitlePosition = CType(3, ESRI.ArcGIS.Carto.esriRectanglePosition)
+        pLegendFormat.TitlePosition = esriRectanglePosition.esriLeftSide
         pLegend.Format = pLegendFormat
         ' remove the hillshade item and hide layer names and headings of the others
         For leCount = pLegend.ItemCount - 1 To 0 Step -1    'reverse
@@ -473,8 +466,6 @@ Public Class VMMMap
 
     End Sub
     Public Sub saveMXD()
-        Dim newDoc = New ESRI.ArcGIS.Carto.MapDocument
-
         Dim tabSubGroup As ITable = pGDBWorkspace.OpenTable("Subgroup")
         ' The file name uses field 1 of the Subgroup row with object ID 1, followed by vtText, so
         ' AddText must have run first.

@@ -76,9 +76,6 @@ Public Class ValTransMap
             pGraphicsCont = pDoc.PageLayout
             Dim strFulPath As String = HomeDir & "\Data\" & strGraph
 
-            Dim pMap As esriCarto.IMap
-            pMap = pDoc.FocusMap
-
             Dim pDataGraphT As esriCartoUI.IDataGraphT
             pDataGraphT = New esriCartoUI.DataGraphT
             pDataGraphT.LoadFromFile(strFulPath)
@@ -180,7 +177,6 @@ Public Class ValTransMap
         Try
 
             'initialize text font and color properties
-            pColor2 = New esriDisplay.RgbColor
             pColor2.RGB = RGB(0, 0, 0)
             Dim pFontDisp As stdole.IFontDisp = New stdole.StdFont
             pFontDisp.Name = "Courier New"
@@ -188,7 +184,6 @@ Public Class ValTransMap
             pFontDisp.Bold = True
 
             Dim pPoint As esriGeometry.IPoint = New esriGeometry.Point
-            pTextSymbol = New esriDisplay.TextSymbol
             pTextSymbol.Font = pFontDisp
             pTextSymbol.Color = pColor2
 
@@ -226,7 +221,6 @@ Public Class ValTransMap
             'Add text elements to the graphics container of map
             Dim pPageLayout As esriCarto.IPageLayout
             pPageLayout = pDoc.PageLayout
-            Dim pActiveView3 As esriCarto.IActiveView = pPageLayout
             Dim pGraphicsContainer3 As esriCarto.IGraphicsContainer = pPageLayout
             ' Both titles are added with z-order 3.
             pGraphicsContainer3.AddElement(pTSGElement, 3)
@@ -349,15 +343,15 @@ Public Class ValTransMap
             oColors(10).RGB = RGB(255, 0, 0)
 
             ' Create a new raster unique value renderer
-            Dim pRasterUnique As esriCarto.IRasterRenderer
+            Dim pRasterRenderer As esriCarto.IRasterRenderer
             Dim pRasterUniqueValueRenderer As esriCarto.IRasterUniqueValueRenderer
             pRasterUniqueValueRenderer = New esriCarto.RasterUniqueValueRenderer
-            pRasterUnique = pRasterUniqueValueRenderer
+            pRasterRenderer = pRasterUniqueValueRenderer
             ' Set raster and update
             ' This will set the classes based on the raster data source and 
             ' will clear any existing classes
-            pRasterUnique.Raster = pRaster
-            pRasterUnique.Update()
+            pRasterRenderer.Raster = pRaster
+            pRasterRenderer.Update()
 
             ' set the class count
             pRasterUniqueValueRenderer.ClassCount(0) = rowCount
@@ -393,11 +387,11 @@ Public Class ValTransMap
 
             ' Update runs again so the classes added above take effect before the renderer is
             ' assigned.
-            pRasterUnique.Update()
+            pRasterRenderer.Update()
             pRLayer.Renderer = pRasterUniqueValueRenderer
             pRLayer = Nothing
             pRasterUniqueValueRenderer = Nothing
-            pRasterUnique = Nothing
+            pRasterRenderer = Nothing
             pFillSymbol = Nothing
             pRaster = Nothing
             pRLayer = Nothing
@@ -516,17 +510,11 @@ Public Class ValTransMap
         Dim pActiveView As esriCarto.IActiveView = pPageLayout
         Dim pGraphicsContainer As esriCarto.IGraphicsContainer = pPageLayout
 
-        ' Cast the page layout to IGraphicsContainer to get to frames
-        Dim pGraphicsContainer3D As esriCarto.IGraphicsContainer
-        pGraphicsContainer3D = CType(pDoc.PageLayout, esriCarto.IGraphicsContainer)
-
         ' Find the Map frame. (black border)
-        Dim pMapFrame As esriCarto.IMapFrame = CType(pGraphicsContainer3D.FindFrame(pDoc.FocusMap), esriCarto.IMapFrame)
+        Dim pMapFrame As esriCarto.IMapFrame = CType(pGraphicsContainer.FindFrame(pDoc.FocusMap), esriCarto.IMapFrame)
 
         ' Element for border
         pMapFrame.Border = Nothing
-        Dim pFrameElement As esriCarto.IElement
-        pFrameElement = CType(pGraphicsContainer3D.FindFrame(pDoc.FocusMap), esriCarto.IElement)
 
 
         ' Create legend
@@ -559,14 +547,13 @@ Public Class ValTransMap
     Public Sub formLeg()
         ' Find Legend from Map Surround
         Dim i As Long
-        Dim pStdFontTextSmbol As stdole.StdFont = New stdole.StdFont
-        With pStdFontTextSmbol
+        Dim pStdFont As stdole.StdFont = New stdole.StdFont
+        With pStdFont
             .Name = "Courier New"
             .Size = 14
             .Bold = True
         End With
         Dim pLegendFormatExist As esriCarto.LegendFormat = New esriCarto.LegendFormat
-        pLegendFormatExist = New esriCarto.LegendFormat
         pLegendFormatExist.HeadingGap = 17
         pLegendFormatExist.VerticalItemGap = 15
         Dim pLegendExist As esriCarto.ILegend
@@ -588,7 +575,7 @@ Public Class ValTransMap
         ' visited.
         For i = pLegendExist.ItemCount - 1 To 0 Step -1
             pTextSymb = pLegendExist.Item(i).LegendClassFormat.LabelSymbol
-            pTextSymb.Font = pStdFontTextSmbol
+            pTextSymb.Font = pStdFont
             pLegendExist.Item(i).LegendClassFormat.LabelSymbol = pTextSymb
             If pLegendExist.Item(i).Layer.Name = Hillshade Then
                 pLegendExist.RemoveItem(i)
@@ -609,13 +596,11 @@ Public Class ValTransMap
     ''' </summary>
     Public Sub saveMXD()
 
-        Dim mxd As esriCarto.IMapDocument
-        mxd = New esriCarto.MapDocument
         Dim tempString As String
         Dim pTable As esriGeodatabase.ITable = pGDBWorkspace.OpenTable("Subgroup")
         Dim pRow As esriGeodatabase.IRow = pTable.GetRow(1)
         tempString = HomeDir & "/" & pRow.Value(1) & "_" & vtText
-        m_application.SaveAsDocument((tempString), False)
+        m_application.SaveAsDocument(tempString, False)
 
     End Sub
 

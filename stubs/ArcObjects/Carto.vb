@@ -556,6 +556,7 @@ Namespace ESRI.ArcGIS.Carto
 
     Public Enum esriRectanglePosition
         esriTopSide = 1
+        esriLeftSide = 3
     End Enum
 
     Public Class LegendFormat
@@ -642,13 +643,6 @@ Namespace ESRI.ArcGIS.Carto
             Return "Legend """ & Title & """: " & String.Join(", ", items.Select(
                 Function(i) i.Layer.Name & If(i.ShowLayerName, "", " (no layer name)")))
         End Function
-    End Class
-
-    Public Interface IMapDocument
-    End Interface
-
-    Public Class MapDocument
-        Implements IMapDocument
     End Class
 
 End Namespace
