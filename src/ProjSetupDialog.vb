@@ -67,12 +67,10 @@ Public Class ProjSetupDialog
         Dim pTextElement As ITextElement
         Dim pElement As IElement
         Dim pElement2 As IElement
-        Dim arcmapDocument As IMxDocument = CType(pDoc, IMxDocument)
 
         'Create a new TextSymbol and set color and font face
         Dim txtSymbol As IFormattedTextSymbol = New TextSymbolClass
         Dim color As IColor = New RgbColor
-        color = New RgbColor
         color.RGB = RGB(0, 0, 0)
         'Font is optional because the default system font is used if not specified
         Dim stdFont As stdole.IFontDisp = New stdole.StdFont
@@ -82,7 +80,6 @@ Public Class ProjSetupDialog
 
         'Set the map text location with point
         Dim pPoint As IPoint = New ESRI.ArcGIS.Geometry.Point
-        txtSymbol = New TextSymbol
         txtSymbol.Font = stdFont
         txtSymbol.Color = color
         txtSymbol.HorizontalAlignment = esriTextHorizontalAlignment.esriTHACenter
@@ -121,15 +118,14 @@ Public Class ProjSetupDialog
         pElement2.Geometry = pPoint
 
         'add the text to the page layout and repaint
-        Dim pLayOut As IPageLayout = CType(arcmapDocument.PageLayout, IPageLayout)
-        Dim pView As IActiveView = CType(pLayOut, IActiveView)
+        Dim pLayOut As IPageLayout = pDoc.PageLayout
         Dim pGraphicsContainer As IGraphicsContainer = CType(pLayOut, IGraphicsContainer)
         pGraphicsContainer.AddElement(pElement, 3)
         pGraphicsContainer.AddElement(pElement2, 3)
 
         'Refresh The View Only Changes Actually Performed In ArcMap
-        arcmapDocument.UpdateContents()
-        arcmapDocument.ActiveView.Refresh()
+        pDoc.UpdateContents()
+        pDoc.ActiveView.Refresh()
     End Sub
 
     ''' <summary>
@@ -258,7 +254,6 @@ Public Class ProjSetupDialog
         pFeatCursor = pFeatcls1.Search(pQFilter, False)
         pFeature = pFeatCursor.NextFeature
         qextent = pFeature.Extent
-        Dim pArcmapapp As IMxApplication = CType(m_pApplication, IMxApplication)
         pDoc = CType(m_pApplication.Document, IMxDocument)
         Dim pView As IActiveView = pDoc.ActiveView
         'find the maps collection of active document
@@ -295,7 +290,6 @@ Public Class ProjSetupDialog
         Dim State_Boundary As IFeatureClass = pGDBWorkspace.OpenFeatureClass(cb_locBnd.Text)
         'Determine the total extent of the locator map based on the extents of the polygon features
         Dim cntyExtent As IEnvelope = Nothing
-        Dim CountyString As String = Nothing
         'loops through features and adds find and counties
         Do Until pFeature Is Nothing
             qextent.Union(pFeature.Extent)
@@ -369,7 +363,7 @@ Public Class ProjSetupDialog
         pLocMap.AddLayer(pGeoFeatLayer)
 
         'Set paper to horizontal
-        Dim pLayOut As IPageLayout = CType(pDoc.PageLayout, IPageLayout)
+        Dim pLayOut As IPageLayout = pDoc.PageLayout
         Dim pAv As IActiveView = CType(pLayOut, IActiveView)
         pLayOut.Page.Orientation = 2
         'width inches, height inches
