@@ -4,7 +4,6 @@ Option Explicit On
 
 Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.ADF.BaseClasses
-Imports ESRI.ArcGIS.ADF.CATIDs
 
 <ComClass(SolVESToolbar.ClassId, SolVESToolbar.InterfaceId, SolVESToolbar.EventsId),
  ProgId("SolVES_V1.SolVESToolbar")> _

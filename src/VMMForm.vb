@@ -17,12 +17,10 @@ Public Class VMMForm
         m_application.Visible = False
 
         Dim supp As New support
-        Dim gp As New ESRI.ArcGIS.Geoprocessor.Geoprocessor
         Dim strMsg As String = Nothing
         Dim vmm As New VMMMap
         Dim strValType As String = cb_ValType_VMM.Text, strLandCov As String = Nothing, strKern As String = Nothing
         Dim gdbName As String, strPath As String
-        Dim featWS As IFeatureWorkspace = Nothing
         Dim fileWS As IWorkspaceFactory = Nothing
 
         Try
@@ -143,10 +141,7 @@ Public Class VMMForm
             If System.Runtime.InteropServices.Marshal.IsComObject(fileWS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(fileWS)
             If System.Runtime.InteropServices.Marshal.IsComObject(rasterWorkspaceEx) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(rasterWorkspaceEx)
 
-            featWS = Nothing
             fileWS = Nothing
-            Dim rasterDataset As IRasterDataset = Nothing
-            Dim dataset As IDataset = Nothing
             GC.Collect()
             GC.WaitForPendingFinalizers()
         End Try

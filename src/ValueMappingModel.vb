@@ -1,5 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports ESRI.ArcGIS.ADF.CATIDs
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.ADF.BaseClasses
 Imports ESRI.ArcGIS.ArcMapUI
